@@ -374,7 +374,7 @@ namespace JaldaRel.Database
             }
         }
 
-        public static int GetFileFolderID(string virtualFolderName, string realFolderName, string driveID, bool addNew)
+        public static int GetFileFolderID(string virtualFolderName, string realFolderName, string driveID, bool addNew = false)
         {
             int fileFolderID = -1;
             try

@@ -128,7 +128,7 @@ namespace JaldaRel.FileSyncCommon
                     resultPath = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures);
                     break;
                 case FTSpecialFolders.MyVideos:
-                    resultPath = FTEnviroment.GetFolderPath(AdditionalSpecialFolders.MyVideos);
+                    resultPath = FTEnviroment.GetFolderPath(AdditionalSpecialFolders.MyVideo);
                     break;
                 default:
                     resultPath = string.Empty;
@@ -237,7 +237,7 @@ namespace JaldaRel.FileSyncCommon
             return resultPath;
         }
 
-        public string GetRealEntryPath(string entryPath, FTSpecialFolders folderType, string rootPath)
+        public string GetRealEntryPath(string entryPath, FTSpecialFolders folderType, string rootPath = "")
         {
             if (string.IsNullOrEmpty(rootPath))
             {
@@ -296,7 +296,7 @@ namespace JaldaRel.FileSyncCommon
             throw new Exception("Unable to resolve virtual path");
         }
 
-        public static string GetDriveRealEntryPath(string entryPath, string drive, FTSpecialFolders dataType, string rootPath)
+        public static string GetDriveRealEntryPath(string entryPath, string drive, FTSpecialFolders dataType, string rootPath = "")
         {
             if (string.IsNullOrEmpty(rootPath))
             {
@@ -727,7 +727,10 @@ namespace JaldaRel.FileSyncCommon
             MyPictures,
             MyVideos,
             MySyncDocs,
-            Other
+            Other,
+            // Bounds of the folders that have a display name (Favorites to My Videos)
+            Applications = Favorites,
+            Personal = MySyncDocs
         }
     }
 }
