@@ -21,7 +21,7 @@ Partial Class CWelcomeForm
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.panel = New JaldaRel.Utils.FTGradientPanel
+        Me.panel = New FTGradientPanel
         Me.btn_remind_later = New System.Windows.Forms.Button
         Me.btn_create_sync = New System.Windows.Forms.Button
         Me.welcome_message = New System.Windows.Forms.Label
@@ -83,7 +83,7 @@ Partial Class CWelcomeForm
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents panel As JaldaRel.Utils.FTGradientPanel
+    Friend WithEvents panel As FTGradientPanel
     Friend WithEvents welcome_message As System.Windows.Forms.Label
     Friend WithEvents btn_create_sync As System.Windows.Forms.Button
     Friend WithEvents btn_remind_later As System.Windows.Forms.Button

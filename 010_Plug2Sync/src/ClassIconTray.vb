@@ -102,6 +102,14 @@ Public Class ClassIconTray
 
     #End Region
 
+    #Region "Types"
+
+    Public Enum IconType As Integer
+        [Default] = 0
+    End Enum
+
+    #End Region
+
     #Region "Events"
 
     Public Event ChangeIcon(ByVal icon As Integer)

@@ -593,12 +593,11 @@ Partial Public Class FTMainForm
         End Try
     End Sub
 
-    Public WithEvents ImmediateOutlookSyncAgent As FTSyncAgent
     ''' <summary>
     ''' The date goes through ToFileTime here and back through FromFileTime in SetSyncTime, so both
     ''' ends use local time.
     ''' </summary>
-    Private Sub _ImmediateOutlookSyncAgent_OnLastSyncTimeUpdate(lastSyncTime As Date) Handles ImmediateOutlookSyncAgent.OnLastSyncTimeUpdate
+    Private Sub _ImmediateOutlookSyncAgent_OnLastSyncTimeUpdate(lastSyncTime As Date) Handles _ImmediateOutlookSyncAgent.OnLastSyncTimeUpdate
         Try
             If InvokeRequired Then
                 Dim params As Object() = New Object() {lastSyncTime}
@@ -612,7 +611,7 @@ Partial Public Class FTMainForm
         End Try
     End Sub
 
-    Private Sub _ImmediateSyncAgent_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles ImmediateOutlookSyncAgent.ProgressChanged
+    Private Sub _ImmediateSyncAgent_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles _ImmediateOutlookSyncAgent.ProgressChanged
         Dim params As Object()
         Try
             If InvokeRequired Then

@@ -38,10 +38,10 @@ Imports JaldaRel.Licensing.Wrapper
 	Friend WithEvents split As System.Windows.Forms.Label
 	Friend WithEvents device_name_caption As System.Windows.Forms.Label
 	Friend WithEvents device_last_sync_caption As System.Windows.Forms.Label
-	Friend WithEvents hint As JaldaRel.CustomUI.FTBlinkingLabel
-	Friend WithEvents gradient_panel As JaldaRel.CustomUI.FTGradientPanel
+	Friend WithEvents hint As FTBlinkingLabel
+	Friend WithEvents gradient_panel As FTGradientPanel
     Friend WithEvents sync_progress As System.Windows.Forms.ProgressBar
-    Friend WithEvents AllFolders As JaldaRel.CustomUI.FTListView
+    Friend WithEvents AllFolders As FTListView
 	Friend WithEvents pic_wait As System.Windows.Forms.PictureBox
     Friend WithEvents MenuSafeRemove1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShowIconInTrayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
