@@ -258,17 +258,17 @@ Partial Public Class FTMainForm
                                     .MyOtherFoldersPath)
             End With
 
-            ' Items(0) is Outlook, and Items(1) to Items(6) map in this order to documents, music,
-            ' videos, pics, other and custom. The list view order must match, here and in
+            ' Items(0) is Outlook, and Items(1) to Items(6) map in this order to documents, favorites,
+            ' pictures, music, videos and other (FTSyncDataType). The list view order must match, here and in
             ' EnableFilesImmediateMode. FTRootFolder(5) gives six elements, because VB arrays use
             ' the upper bound.
             Dim SyncFolderList() As FTRootFolder = New FTRootFolder(5) {
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_documents, AllFolders.Items(1).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_music, AllFolders.Items(2).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_videos, AllFolders.Items(3).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_pics, AllFolders.Items(4).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_other, AllFolders.Items(5).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_custom, AllFolders.Items(6).Checked)
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(1).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(2).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(3).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(4).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(5).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(6).Checked)
                     }
 
             Dim SyncOutlook As Boolean = AllFolders.Items(0).Checked
@@ -442,12 +442,12 @@ Partial Public Class FTMainForm
             ' If this folders contain modified, created or deleted files
             ' ImmediateFileSyncAgent MUST issue FileChanged event
             Dim ImmediateFolderList() As FTRootFolder = New FTRootFolder(5) {
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_documents, AllFolders.Items(1).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_music, AllFolders.Items(2).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_videos, AllFolders.Items(3).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_pics, AllFolders.Items(4).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_other, AllFolders.Items(5).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.folder_custom, AllFolders.Items(6).Checked)
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(1).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(2).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(3).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(4).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(5).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(6).Checked)
                     }
             ' Create deletion settings
             Dim DeleteSettings As FTDeletionSettings

@@ -121,7 +121,7 @@ Partial Public Class FTMainForm
                         ' yyyy": short day name, day without a leading zero and short month.
                         ' Format fills in the names in the current culture, and the short time is
                         ' appended in the current culture.
-                        .Text = msg + Environment.NewLine + Format(SyncTime, DTF.LongDatePattern.Replace("dd", "d").Replace("dd", "ddd").Replace("MMMM", "MMM")) + _
+                        .Text = msg + Environment.NewLine + Strings.Format(SyncTime, DTF.LongDatePattern.Replace("dd", "d").Replace("dd", "ddd").Replace("MMMM", "MMM")) + _
                       ", " + SyncTime.ToString("t", CultureInfo.CurrentCulture)
                         .Visible = True
                     End With

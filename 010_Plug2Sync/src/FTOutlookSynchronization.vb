@@ -6,6 +6,9 @@ Imports System.Data.SQLite
 Imports System.Runtime.InteropServices
 
 Imports JaldaRel.Database
+Imports JaldaRel.Database.FTDbProvider
+Imports JaldaRel.Helpers.FTOutlookProvider
+Imports JaldaRel.Helpers.FTOutlookProviderHelper
 Imports JaldaRel.Log
 Imports JaldaRel.Utils
 Imports JaldaRel.OutlookFilters

@@ -1019,7 +1019,7 @@ Public Class FormSettings
         Try
             ' FormMyDocumentsFilters is one instance shared by several buttons, so DataType is set
             ' before every ShowDialog to select the folder type.
-            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.FTMyDocuments
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.MyDocuments
             FormMyDocumentsFilters.ShowDialog()
         Catch ex As Exception
             FTLog.Error(ex.Message)
@@ -1028,7 +1028,7 @@ Public Class FormSettings
 
     Private Sub ButtonMyVideos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonMyVideos.Click
         Try
-            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.FTMyVideos
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.MyVideos
             FormMyDocumentsFilters.ShowDialog()
         Catch ex As Exception
             FTLog.Error(ex.Message)
@@ -1037,7 +1037,7 @@ Public Class FormSettings
 
     Private Sub ButtonMyPictures_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonMyPictures.Click
         Try
-            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.FTMyPictures
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.MyPictures
             FormMyDocumentsFilters.ShowDialog()
         Catch ex As Exception
             FTLog.Error(ex.Message)
@@ -1046,7 +1046,7 @@ Public Class FormSettings
 
     Private Sub ButtonMyMusic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonMyMusic.Click
         Try
-            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.FTMyMusic
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.MyMusic
             FormMyDocumentsFilters.ShowDialog()
 
         Catch ex As Exception
@@ -1056,7 +1056,7 @@ Public Class FormSettings
 
     Private Sub ButtonOtherFolders_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOtherFolders.Click
         Try
-            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.FTOtherFolders
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.Other
             FormMyDocumentsFilters.ShowDialog()
         Catch ex As Exception
             FTLog.Error(ex.Message)

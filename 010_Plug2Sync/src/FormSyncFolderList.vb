@@ -155,12 +155,12 @@ Public Class FormSyncFolderList
             Me.PictureBox1.Image = Me.GetSettingsIcon(Me.DataType)
 
             'Root Path is empty, that means here is some troubles 
-            If Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders AndAlso (String.IsNullOrEmpty(Me._RootPath) OrElse Not Directory.Exists(Me._RootPath)) Then Exit Sub
+            If Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other AndAlso (String.IsNullOrEmpty(Me._RootPath) OrElse Not Directory.Exists(Me._RootPath)) Then Exit Sub
 
             Dim tc As Integer
             tc = System.Environment.TickCount
             ' Favorites cannot take extra folders or advanced filters.
-            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyFavorites Then
+            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Favorites Then
                 Me.ButtonAddFolders.Visible = False
                 Me.LinkLabelAdvanced.Visible = False
             Else
@@ -258,12 +258,12 @@ Public Class FormSyncFolderList
 
                 Dim virtualPath As String = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetVirtualEntryPath(tmpDirInfo.FullName)
                 'We must edit path correctly
-                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then
+                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then
                     ' Assumes the virtual path starts with "{", one digit and "}". Substring(1, 1)
                     ' reads only that digit. A path under another category is re-rooted under the
                     ' OtherFolders prefix. Example: "{2}\Reports" becomes "\Reports" and then
                     ' "{6}\Reports".
-                    If Convert.ToInt32(virtualPath.Substring(1, 1)) <> Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders) Then
+                    If Convert.ToInt32(virtualPath.Substring(1, 1)) <> Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other) Then
                         virtualPath = virtualPath.Substring(3)
                         virtualPath = String.Format("{{6}}{0}", virtualPath)
                     End If
@@ -385,10 +385,10 @@ Public Class FormSyncFolderList
             Dim virtualEntryPath As String = ""
             Dim fileSyncFolders As New JaldaRel.FileSyncCommon.FTFileSyncFolders(Me.SettingCustomFolders)
 
-            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then
+            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then
                 ' The OtherFolders root key is the enum's integer value in braces. Example: a
                 ' value of 4 would give "{4}".
-                virtualEntryPath = String.Format("{{{0}}}", Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders))
+                virtualEntryPath = String.Format("{{{0}}}", Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other))
                 realFolder = fileSyncFolders.GetRealEntryPath(virtualEntryPath, Type, "")
             Else
                 'get path
@@ -416,7 +416,7 @@ Public Class FormSyncFolderList
                 End If
             End Using
 
-            If Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then
+            If Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then
                 Dim newNode As TreeNode = Me.TreeViewFolders.Nodes.Add(virtualEntryPath, tmpDirInfo.Name, 0)
                 newNode.Tag = tmpDirInfo
                 newNode.ToolTipText = tmpDirInfo.FullName
@@ -438,7 +438,7 @@ Public Class FormSyncFolderList
                 End If
             End Using
 
-            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then
+            If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then
                 If Me.TreeViewFolders.Nodes.Count = 0 Then
                     Dim NewNode As TreeNode = Me.TreeViewFolders.Nodes.Add("___empty_node___", ModuleGetStrings.GetString(Me.Name, "NoFoldersSelected"), 0)
                     NewNode.ForeColor = Color.Gray
@@ -820,7 +820,7 @@ Public Class FormSyncFolderList
             Dim PathReal As String = ""
             Dim PathList As String = ""
 
-            PathList = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetFolderPath(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyFavorites)
+            PathList = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetFolderPath(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Favorites)
             PathVirual = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetVirtualEntryPath(PathList)
             PathReal = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetDriveRealEntryPath(PathVirual, Me.Drive, Me.DataType, "")
 
@@ -848,7 +848,7 @@ Public Class FormSyncFolderList
             Me.SpecialFoldersCollection.Add("", PathList)
             Me.SpecialFoldersCollection.Add("", PathReal)
 
-            PathList = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetFolderPath(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVideo)
+            PathList = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetFolderPath(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVideos)
             PathVirual = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetVirtualEntryPath(PathList)
             PathReal = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetDriveRealEntryPath(PathVirual, Me.Drive, Me.DataType, "")
 
@@ -1045,7 +1045,7 @@ Public Class FormSyncFolderList
                                 ' For OtherFolders, child virtual paths are resolved against the
                                 ' root node's key. For the other categories they are resolved
                                 ' against the category root.
-                                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then currentVirtRoot = Node.Name
+                                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then currentVirtRoot = Node.Name
 
                                 SaveIgnoredFoldersDeep(Node, DeviceDbProvider, newSyncID, fileSyncFolders, currentVirtRoot)
 
@@ -1055,8 +1055,8 @@ Public Class FormSyncFolderList
                         ' Custom folders are saved only when the tree holds more than the category
                         ' root, or always for OtherFolders, where every top-level node is a custom
                         ' folder.
-                        If (Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders And Me.TreeViewFolders.Nodes.Count > 1) Or _
-                            Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders Then
+                        If (Me.DataType <> JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other And Me.TreeViewFolders.Nodes.Count > 1) Or _
+                            Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other Then
                             'Add custom folders folder
                             Me.SaveCustomFolders(DeviceDbProvider, fileSyncFolders)
                         End If
@@ -1292,7 +1292,7 @@ Public Class FormSyncFolderList
             For Each folder As TreeNode In Me.TreeViewFolders.Nodes
                 ' For OtherFolders every top-level node is custom. For the other categories index
                 ' 0 is the category root, which SaveIngoredFolders has already written.
-                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders OrElse folder.Index <> 0 Then
+                If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other OrElse folder.Index <> 0 Then
                     Try
                         'Save folder
                         If DriveDbProvider.AddCustomFolder(folder.Name, Convert.ToInt32(Me.DataType)) = False Then
@@ -1812,15 +1812,15 @@ Public Class FormSyncFolderList
             Select Case Type
                 Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyDocuments
                     Return My.Resources.Resources.mydocuments_32x32
-                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyFavorites
+                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Favorites
                     Return My.Resources.Resources.myfavorites_32x32
                 Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyMusic
                     Return My.Resources.Resources.mymusic_32x32
-                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.OtherFolders
+                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other
                     Return My.Resources.Resources.otherfolders_32x32
                 Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyPictures
                     Return My.Resources.Resources.mypictures_32x32
-                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVideo
+                Case JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVideos
                     Return My.Resources.Resources.myvideo_32x32
                 Case Else
                     Return My.Resources.Resources.mydocuments_32x32

@@ -242,22 +242,22 @@ Friend NotInheritable Class SettingsFileFilters
             Dim enabled As Boolean = False
             
             Select Case DataType
-                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyDocs
+                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyDocuments
                     If Me.MyDocsSkipMediaFiles = True Then enabled = True
                     If Me.MyDocsSyncPeriod > 0 Then enabled = True
                     If Me.MyDocsSkipLargeFiles = True Then enabled = True
                     
-                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyMus
+                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyMusic
                     If Me.MyMusSkipMediaFiles = True Then enabled = True
                     If Me.MyMusSyncPeriod > 0 Then enabled = True
                     If Me.MyMusSkipLargeFiles = True Then enabled = True
                     
-                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyPics
+                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyPictures
                     If Me.MyPicsSkipMediaFiles = True Then enabled = True
                     If Me.MyPicsSyncPeriod > 0 Then enabled = True
                     If Me.MyPicsSkipLargeFiles = True Then enabled = True
                     
-                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVids
+                Case Global.JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.MyVideos
                     If Me.MyVidsSkipMediaFiles = True Then enabled = True
                     If Me.MyVidsSyncPeriod > 0 Then enabled = True
                     If Me.MyVidsSkipLargeFiles = True Then enabled = True
