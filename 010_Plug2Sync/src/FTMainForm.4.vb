@@ -626,9 +626,9 @@ Partial Public Class FTMainForm
                 args(0) = sender
                 args(1) = e
 
-                ' This hops to the UI thread. Invoke blocks the watcher thread until RaisedEvent
-                ' has run with the same sender and e.
-                Me.Invoke(New System.EventHandler(AddressOf RaisedEvent), args)
+                ' This hops to the UI thread. Invoke blocks the watcher thread until this handler
+                ' has run there with the same sender and e.
+                Me.Invoke(New System.EventHandler(AddressOf DriveWatcher_DriveStateChanged), args)
 
             Else
                 'This is fully plugged in drive
@@ -683,19 +683,18 @@ Partial Public Class FTMainForm
                         If CurrentDeviceMode = FTDeviceMode.device_disconnected Then
                             'We have synchronized device that is disconnected right now - start synchronization again
                             If IsEstablished(drive2.DrivePlug2SyncID) = True Then
-                                ' The root name looks like "E:\", so Substring(0, 2) gives "E:".
-                                ' That is the form compared with FTDrive.DriveLetter in
-                                ' SetLastActiveDrive.
-                                SetLastActiveDrive(e.DriveInfo.RootDirectory.Name.Substring(0, 2))
+                                ' GetDriveLetter gives the whole root ("E:" or a mount point), the
+                                ' form compared with FTDrive.DriveLetter in SetLastActiveDrive.
+                                SetLastActiveDrive(FTDrive.GetDriveLetter(e.DriveInfo))
                             End If
                         Else
-                            SetLastActiveDrive(e.DriveInfo.RootDirectory.Name.Substring(0, 2))
+                            SetLastActiveDrive(FTDrive.GetDriveLetter(e.DriveInfo))
                         End If
                     Else
                         ' An active drive is only replaced when the newly ready drive has a
                         ' partnership and the active one has none.
                         If IsEstablished(drive2.DrivePlug2SyncID) = True And IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
-                            SetLastActiveDrive(e.DriveInfo.RootDirectory.Name.Substring(0, 2))
+                            SetLastActiveDrive(FTDrive.GetDriveLetter(e.DriveInfo))
                         End If
                     End If
 

@@ -377,7 +377,7 @@ Public Class FTMainSync
 
                     ' Stores whose file already lives on the active drive are not paired, so the
                     ' drive's own PSTs are never synced against themselves.
-                    If storeFilePath.Substring(0, 2) = ActiveDrive.DriveLetter Then Continue For
+                    If storeFilePath.Replace("/", "\").StartsWith(ActiveDrive.DriveLetter.Replace("/", "\") & "\") Then Continue For
                     ' Only the file name is kept and placed in the drive's Outlook folder, e.g.
                     ' "C:\Mail\archive.pst" becomes "E:\Plug2Sync\Outlook\archive.pst" when
                     ' PstPath is "E:\Plug2Sync\Outlook".
