@@ -403,25 +403,25 @@ namespace JaldaRel.FileSyncCommon
                 if(specialFolders.Contains(folderPath))
                     return true;
 
-                if(folderPath.Contains(GetInternetCache()))
+                if(ContainsFolder(folderPath, GetInternetCache()))
                     return true;
-                if(folderPath.Contains(GetRecent()))
+                if(ContainsFolder(folderPath, GetRecent()))
                     return true;
-                if(folderPath.Contains(GetSendTo()))
+                if(ContainsFolder(folderPath, GetSendTo()))
                     return true;
-                if(folderPath.Contains(GetStartMenu()))
+                if(ContainsFolder(folderPath, GetStartMenu()))
                     return true;
-                if(folderPath.Contains(GetStartup()))
+                if(ContainsFolder(folderPath, GetStartup()))
                     return true;
-                if(folderPath.Contains(GetSystem()))
+                if(ContainsFolder(folderPath, GetSystem()))
                     return true;
 
-                if((folderPath.Contains(GetApplicationData()) || 
-                    folderPath.Contains(GetCommonApplicationData()) ||
-                    folderPath.Contains(GetLocalApplicationData())))
+                if((ContainsFolder(folderPath, GetApplicationData()) || 
+                    ContainsFolder(folderPath, GetCommonApplicationData()) ||
+                    ContainsFolder(folderPath, GetLocalApplicationData())))
                 {
-                    if(!folderPath.Contains(GetFavorites()) && !folderPath.Contains(GetMyDocuments()) && !folderPath.Contains(GetMyMusic()) &&
-                       !folderPath.Contains(GetMyPictures()) && !folderPath.Contains(GetMyVideos()) && !folderPath.Contains(GetDesktop()))
+                    if(!ContainsFolder(folderPath, GetFavorites()) && !ContainsFolder(folderPath, GetMyDocuments()) && !ContainsFolder(folderPath, GetMyMusic()) &&
+                       !ContainsFolder(folderPath, GetMyPictures()) && !ContainsFolder(folderPath, GetMyVideos()) && !ContainsFolder(folderPath, GetDesktop()))
                     return true;
                 }
                 
@@ -522,6 +522,12 @@ namespace JaldaRel.FileSyncCommon
             }
             catch
             {}
+        }
+
+        // A Windows folder that this system lacks is "", which every path contains
+        private static bool ContainsFolder(string folderPath, string folder)
+        {
+            return !string.IsNullOrEmpty(folder) && folderPath.Contains(folder);
         }
 
         private static void AddPlug2SyncSpecialFolder(List<string> folders, string folderPath)

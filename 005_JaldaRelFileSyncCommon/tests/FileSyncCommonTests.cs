@@ -31,6 +31,14 @@ namespace JaldaRel.FileSyncCommon.Tests
         }
 
         [Fact]
+        public void AnOrdinaryFolderIsNotSpecialWhereTheSystemLacksAWindowsFolder()
+        {
+            FTCustomFolders custom = new FTCustomFolders("", "", "", "", "", "");
+            string pictures = FTFileSyncFolders.GetFolderPath(Folders.MyPictures);
+            Assert.False(FTFileSyncFolders.IsSpecialFolder(Path.Combine(pictures, "Holidays"), custom, "/media/stick", Folders.MyPictures));
+        }
+
+        [Fact]
         public void MapsAVirtualPathToTheDriveFolderOfItsType()
         {
             string drivePath = FTFileSyncFolders.GetDriveRealEntryPath("{4}\\Holidays", "/media/stick", Folders.MyPictures);
