@@ -97,7 +97,7 @@ namespace JaldaRel.Helpers
                 object messageClass = null;
                 for (int i = 0; i < foldersList.Count; i++)
                 {
-                    String subFolderName = foldersList[i];
+                    String subFolderName = foldersList[i].Replace("%2F", "/");
                     subFolder = folder.Folders[subFolderName];
                     sourceSubFolder = sourceFolder != null ? sourceFolder.Folders[subFolderName] : null;
                     if (i == foldersList.Count - 1)
@@ -106,7 +106,6 @@ namespace JaldaRel.Helpers
                         messageClass = FTOutlookProviderHelper.GetRdoFolderTypeFromItemType(sourceSubFolder.DefaultMessageClass);
                     else
                         messageClass = "IPM.Note";
-					subFolderName = subFolderName.Replace("%2F", "/");
                     try
                     {
                         for (int j = 0; j != folderNameCounter; j++)
