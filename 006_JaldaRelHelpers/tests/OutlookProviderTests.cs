@@ -16,6 +16,7 @@ namespace JaldaRel.Helpers.Tests
         private static RDOStore NewStore()
         {
             string path = Path.Combine(Path.GetTempPath(), "p2s-tests", Guid.NewGuid().ToString("N") + ".pst");
+            Directory.CreateDirectory(Path.GetDirectoryName(path));
             return new RDOSession().LogonPstStore(path);
         }
 

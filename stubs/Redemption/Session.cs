@@ -92,9 +92,9 @@ namespace Redemption
         /// <summary>Adds a store file (made when missing) to the session; a file in the profile folder stays in the profile.</summary>
         public RDOStore AddPSTStore(string path, object format = null, string displayName = null)
         {
-            string full = Path.GetFullPath(path);
-            var s = list.FirstOrDefault(x => Path.GetFullPath(((RDOPstStore)x).PstPath) == full);
-            if (s == null) list.Add(s = new RDOPstStore(session, StoreData.Open(path, displayName, false), path));
+            var d = StoreData.Open(path, displayName, false);
+            var s = list.FirstOrDefault(x => x.Data == d);
+            if (s == null) list.Add(s = new RDOPstStore(session, d, path));
             return s;
         }
     }

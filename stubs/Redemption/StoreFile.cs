@@ -62,8 +62,10 @@ namespace Redemption
         long stampTime = -1, stampLength = -1;
         Timer poller;
 
-        public event RDOStoreEntryEventHandler OnMessageCreated, OnMessageModified, OnMessageCopied,
-            OnFolderCreated, OnFolderModified, OnFolderDeleted, OnFolderCopied;
+        public event RDOStoreEntryEventHandler OnMessageCreated, OnMessageModified, OnFolderCreated, OnFolderModified, OnFolderDeleted;
+#pragma warning disable 0067 // never raised: see RDOStore.OnMessageCopied
+        public event RDOStoreEntryEventHandler OnMessageCopied, OnFolderCopied;
+#pragma warning restore 0067
         public event RDOStoreDeletedExEventHandler OnMessageDeletedEx;
         public event RDOStoreMovedExEventHandler OnMessageMovedEx, OnFolderMovedEx;
 
@@ -72,7 +74,8 @@ namespace Redemption
         /// <summary>Opens (or creates) the store file; a store made for an Outlook profile gets all default folders.</summary>
         public static StoreData Open(string path, string displayName, bool profileStore)
         {
-            string key = System.IO.Path.GetFullPath(path);
+            // Backslash paths (as the program builds them, run with MONO_IOMAP) name the same file as slash paths.
+            string key = System.IO.Path.GetFullPath(System.IO.Path.DirectorySeparatorChar == '/' ? path.Replace('\\', '/') : path);
             lock (open)
             {
                 StoreData d;
@@ -288,9 +291,7 @@ namespace Redemption
 
         public void Write()
         {
-            string dir = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(Path));
-            Directory.CreateDirectory(dir);
-            string tmp = System.IO.Path.Combine(dir, "." + System.IO.Path.GetFileName(Path) + "." + System.Diagnostics.Process.GetCurrentProcess().Id + ".tmp");
+            string tmp = Path + "." + System.Diagnostics.Process.GetCurrentProcess().Id + ".tmp";
             using (var w = new BinaryWriter(File.Create(tmp)))
             {
                 w.Write(Magic); w.Write(S.Guid); w.Write(S.Name); w.Write(S.RootId); w.Write(S.IpmRootId);
