@@ -11,6 +11,7 @@ Imports JaldaRel.Synchronization
 Imports JaldaRel.Utils
 Imports JaldaRel.Helpers
 Imports JaldaRel.Log
+Imports JaldaRel.FileSynchronization
 
 #End Region
 

@@ -1795,7 +1795,7 @@ Public Class FormSyncFolderList
 
         Dim RetPath As String = String.Empty
         If folder = 113 Then
-            RetPath = JaldaRel.Utils.FTEnviroment.GetFolderPath(JaldaRel.Utils.AdditionalSpecialFolders.CSIDL_PROFILE_INDEX)
+            RetPath = JaldaRel.Utils.FTEnviroment.GetFolderPath(JaldaRel.Utils.AdditionalSpecialFolders.MyVideo)
         Else
             RetPath = System.Environment.GetFolderPath(CType(folder, System.Environment.SpecialFolder))
         End If
