@@ -60,6 +60,13 @@ namespace JaldaRel.Helpers
                 lockedItems.Add(entryID);
         }
 
+        /// <summary>True once for an item that the sync registered: the instant agent then skips its notification.</summary>
+        public static bool RemoveLockedItem(string entryID)
+        {
+            lock (lockedItems)
+                return lockedItems.Remove(entryID);
+        }
+
         /// <summary>"\\Store\A\B" gives "\A\B": the path below the store, so paths of two stores compare.</summary>
         public static string PathWithoutTopName(string path)
         {

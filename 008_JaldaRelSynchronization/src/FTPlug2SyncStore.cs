@@ -109,6 +109,8 @@ namespace JaldaRel.Synchronization
             this.leftStore = leftStore;
             this.rightStore = rightStore;
             this.rightSession = rightSession;
+            JoinStore(leftStore);
+            JoinStore(rightStore);
         }
 
         public FTPlug2SyncStore(RDOStore leftStore, string rightPstPath)
@@ -116,6 +118,26 @@ namespace JaldaRel.Synchronization
             
             this.leftStore = leftStore;
             this.rightPstPath = rightPstPath;
+            JoinStore(leftStore);
+        }
+
+        // The store's notifications reach the handlers below, which raise them for this pair
+        private void JoinStore(RDOStore store)
+        {
+            if (store == null)
+            {
+                return;
+            }
+            store.OnMessageCopied += FtStore_OnMessageCopied;
+            store.OnMessageCreated += FtStore_OnMessageCreated;
+            store.OnMessageDeletedEx += FtStore_OnMessageDeletedEx;
+            store.OnMessageModified += FtStore_OnMessageModified;
+            store.OnMessageMovedEx += FtStore_OnMessageMovedEx;
+            store.OnFolderCopied += FtStore_OnFolderCopied;
+            store.OnFolderCreated += FtStore_OnFolderCreated;
+            store.OnFolderDeleted += FtStore_OnFolderDeleted;
+            store.OnFolderModified += FtStore_OnFolderModified;
+            store.OnFolderMovedEx += FtStore_OnFolderMovedEx;
         }
         #endregion
 

@@ -21,7 +21,7 @@ Public Class FTApplySyncChanges
     Private MainCount As Long = 0
     Private Const GarbageInterval As Integer = 1000
 
-    Private Plug2SyncStores As Dictionary(Of String, FTPlug2SyncStore)
+    Private Plug2SyncStores As Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore)
 
     Private Enum CollectionFromTypes As Integer
         FromPC = 1
@@ -34,7 +34,7 @@ Public Class FTApplySyncChanges
     ''' and swallows its own failure, and the next step still runs. Cancellation, including a
     ''' missing drive, stops the pass between steps.
     ''' </summary>
-    Public Sub Apply(ByVal MainCount As Long, ByRef Plug2SyncStores As Dictionary(Of String, FTPlug2SyncStore))
+    Public Sub Apply(ByVal MainCount As Long, ByRef Plug2SyncStores As Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore))
         Dim progressMax As Long
         Try
             Me.Plug2SyncStores = Plug2SyncStores
@@ -361,7 +361,7 @@ Public Class FTApplySyncChanges
                 Throw New Exception("SQLCommand Is Nothing")
             End If
             Dim tmpStoreID As String = ""
-            Dim tmpPlug2SyncStore As FTPlug2SyncStore = Nothing
+            Dim tmpPlug2SyncStore As JaldaRel.Synchronization.FTPlug2SyncStore = Nothing
             For Each tmpItem In NewPairsCollection
                 tmpFolderPair = Nothing
                 If Not tmpItem Is Nothing Then
@@ -566,7 +566,7 @@ Public Class FTApplySyncChanges
                 Throw New Exception("SQLCommand Is Nothing")
             End If
 
-            Dim tmpPlug2SyncStore As FTPlug2SyncStore
+            Dim tmpPlug2SyncStore As JaldaRel.Synchronization.FTPlug2SyncStore
             Dim tmpRDOStoreLeft As RDOStore = Nothing
             Dim tmpRDOStoreRight As RDOStore = Nothing
             Dim tmpFolderPair As FTFoldersPair
@@ -1030,7 +1030,7 @@ CancellationPendingPoint:
             Dim tmpStoreID As String = ""
 
             Dim GCCounter As Long = 0
-            Dim tmpPlug2SyncStore As FTPlug2SyncStore = Nothing
+            Dim tmpPlug2SyncStore As JaldaRel.Synchronization.FTPlug2SyncStore = Nothing
             For Each Item In DeletedItems
                 Dim tmpCollectionItem As ClassItemDelete = DirectCast(Item, ClassItemDelete)
                 Dim tmpFolderPair As FTFoldersPair = Nothing
@@ -1311,7 +1311,7 @@ CancellationPendingPoint:
             Dim tmpStoreRight As RDOStore = Nothing
             Dim tmpStoreID As String = ""
             GCCounter = 0
-            Dim tmpPlug2SyncStore As FTPlug2SyncStore = Nothing
+            Dim tmpPlug2SyncStore As JaldaRel.Synchronization.FTPlug2SyncStore = Nothing
             For Each item In ModifiedItems
                 Dim tmpFolderPair As FTFoldersPair = Nothing
                 Try

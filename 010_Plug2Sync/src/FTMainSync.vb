@@ -52,7 +52,7 @@ Public Class FTMainSync
     Private WithEvents OutlookSync As FTOutlookSynchronization = Nothing
     Private WithEvents FileSync As FTFolderSynchronization = Nothing
 
-    Private Plug2SyncRdoStores As Dictionary(Of String, FTPlug2SyncStore) = New Dictionary(Of String, FTPlug2SyncStore)
+    Private Plug2SyncRdoStores As Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore) = New Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore)
 
     Private isTrialValue As Boolean
     Public Property IsTrial() As Boolean
@@ -288,7 +288,7 @@ Public Class FTMainSync
         End Try
         Try
             If Plug2SyncRdoStores Is Nothing = False Then
-                For Each rStores As FTPlug2SyncStore In Plug2SyncRdoStores.Values
+                For Each rStores As JaldaRel.Synchronization.FTPlug2SyncStore In Plug2SyncRdoStores.Values
                     Try
                         Try
                             If rStores.RightSession.LoggedOn Then
@@ -343,7 +343,7 @@ Public Class FTMainSync
         Dim syncPstFolder As String = PstPath
         Dim pstFiles As String() ' List of pst files on drive
         'Get number of stores. Initialize iteration from 1.
-        Plug2SyncRdoStores = New Dictionary(Of String, FTPlug2SyncStore)()
+        Plug2SyncRdoStores = New Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore)()
         Dim storesCount As Integer = tmpRdoSession1.Stores.Count
         For i As Integer = 1 To storesCount
             Dim defaultStore As Boolean = False
@@ -389,7 +389,7 @@ Public Class FTMainSync
                 If Not System.IO.File.Exists(fullPath) AndAlso Not tmpRdoSession1.Stores.Item(i).Default Then Continue For
                 Dim storeSession As New RDOSession()
                 Dim leftStore As RDOStore = FTOutlookSession.LogonPSTStore(storeSession, fullPath, tmpRdoSession1.Stores.Item(i).Name, "", False)
-                Dim syncStore As New FTPlug2SyncStore(tmpRdoSession1.Stores.Item(i), leftStore, storeSession)
+                Dim syncStore As New JaldaRel.Synchronization.FTPlug2SyncStore(tmpRdoSession1.Stores.Item(i), leftStore, storeSession)
                 Plug2SyncRdoStores.Add(ID, syncStore)
             Catch ex As Exception
                 ' A failing non-default store is skipped so the others still sync. A failure on
@@ -408,7 +408,7 @@ Public Class FTMainSync
                     ' The default store's drive PST was already paired in the loop above.
                     If System.IO.Path.GetFileName(pstFile) = FTGlobals.GetDefaultPstName(tmpRdoSession1, syncPstFolder) Then Continue For
                     Dim isNotInAdded As Boolean = False
-                    For Each syncStore As FTPlug2SyncStore In Plug2SyncRdoStores.Values
+                    For Each syncStore As JaldaRel.Synchronization.FTPlug2SyncStore In Plug2SyncRdoStores.Values
                         ' A drive file counts as matched when its path equals a paired store's
                         ' RightStore PST path.
                         If DirectCast(syncStore.RightStore, Redemption.RDOPstStore).PstPath = pstFile Then
@@ -426,7 +426,7 @@ Public Class FTMainSync
                         Dim rdoNewSession As New RDOSession()
                         Dim newRightStore As RDOStore = FTOutlookSession.LogonPSTStore(rdoNewSession, pstFile, Nothing, "", False)
                         Dim newLeftPSTStore As RDOStore = tmpRdoSession1.Stores.AddPSTStore(pstParentFolder, Reflection.Missing.Value, newRightStore.Name)
-                        Dim syncStore As New FTPlug2SyncStore(newLeftPSTStore, newRightStore, rdoNewSession)
+                        Dim syncStore As New JaldaRel.Synchronization.FTPlug2SyncStore(newLeftPSTStore, newRightStore, rdoNewSession)
                         ' Dictionary.Add throws on a repeated key; here that is swallowed and the
                         ' file is skipped.
                         Dim ID As String = FTOutlookProvider.GetStoreID(newLeftPSTStore)

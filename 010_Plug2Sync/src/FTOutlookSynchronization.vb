@@ -120,7 +120,7 @@ Imports JaldaRel.OutlookFilters
     ''' whole run. The Finally block then closes the SQLite connection and releases COM references,
     ''' and it also runs on every cancel Exit Sub.
     ''' </summary>
-    Public Sub Sync(ByVal SyncDirection As Integer, ByRef Plug2SyncStores As Dictionary(Of String, FTPlug2SyncStore), ByVal DrivePath As String, ByVal DriveID As String)
+    Public Sub Sync(ByVal SyncDirection As Integer, ByRef Plug2SyncStores As Dictionary(Of String, JaldaRel.Synchronization.FTPlug2SyncStore), ByVal DrivePath As String, ByVal DriveID As String)
 
         Dim CurrentFolder As RDOFolder = Nothing
         Dim TmpFolder As RDOFolder = Nothing
@@ -147,7 +147,7 @@ Imports JaldaRel.OutlookFilters
 
             ' ItemsCount sums the folder counts and item counts of both stores over all pairs. It
             ' is the denominator for ProgressPlus. Errors while counting are ignored.
-            For Each Store As FTPlug2SyncStore In Plug2SyncStores.Values
+            For Each Store As JaldaRel.Synchronization.FTPlug2SyncStore In Plug2SyncStores.Values
                 Try
                     GetFoldersCount(Store.LeftStore.IPMRootFolder.Folders, ItemsCount)
                     GetFoldersCount(Store.RightStore.IPMRootFolder.Folders, ItemsCount)
@@ -165,7 +165,7 @@ Imports JaldaRel.OutlookFilters
 
             Dim isOutlookSynchro As Boolean = True
 
-            For Each Store As FTPlug2SyncStore In Plug2SyncStores.Values
+            For Each Store As JaldaRel.Synchronization.FTPlug2SyncStore In Plug2SyncStores.Values
 
                 ' These fields identify the pair for everything below, including
                 ' GetDeletedFolderEntryID and the metadata calls. They must be set before any
