@@ -1,9 +1,15 @@
 Imports System.IO
 Imports JaldaRel.Log
+Imports JaldaRel.FileSyncCommon
 
 <System.Runtime.InteropServices.ComVisible(False)> _
 Public Module FTPushFileSystem
     Dim FileWatchers As Collection
+
+    ''' <summary>
+    ''' Raised on a watcher thread for each change under an enabled root (FTFileSyncAgent listens).
+    ''' </summary>
+    Public Event FileSystemChanged(ByVal change As FTFileSystemInfo)
 
     Public Sub Enable(ByVal RootPaths() As String)
         Dim RootPath As String
@@ -13,6 +19,8 @@ Public Module FTPushFileSystem
             Disable()
             FileWatchers = New Collection
             For Each RootPath In RootPaths
+                ' Under Mono a watcher on a backslash path stays silent, so it gets the system's separator
+                RootPath = RootPath.Replace("\"c, Path.DirectorySeparatorChar)
                 objFileWatcher = New FileSystemWatcher(RootPath)
                 With objFileWatcher
                     .EnableRaisingEvents = True ' Questo abilita le notifiche
@@ -49,19 +57,15 @@ Public Module FTPushFileSystem
 
     Private Sub OnFileChanged(ByVal source As Object, ByVal e As FileSystemEventArgs)
         Try
-            System.Console.WriteLine("OnFileChanged: " & e.Name)
+            RaiseEvent FileSystemChanged(New FTFileSystemInfo(e.Name, e.FullPath, FTFileSystemInfo.FTAction.Change, FileLength(e.FullPath)))
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
     End Sub
 
     Private Sub OnFileCreated(ByVal source As Object, ByVal e As FileSystemEventArgs)
-        Dim fiFileInfo As System.IO.FileInfo
-
         Try
-            fiFileInfo = New System.IO.FileInfo(e.FullPath)
-
-            System.Console.WriteLine("OnFileCreated: " & e.Name)
+            RaiseEvent FileSystemChanged(New FTFileSystemInfo(e.Name, e.FullPath, FTFileSystemInfo.FTAction.Create, FileLength(e.FullPath)))
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
@@ -69,7 +73,7 @@ Public Module FTPushFileSystem
 
     Private Sub OnFileRenamed(ByVal source As Object, ByVal e As RenamedEventArgs)
         Try
-            System.Console.WriteLine("OnFileRenamed: " & e.Name)
+            RaiseEvent FileSystemChanged(New FTFileSystemInfo(e.Name, e.OldName, e.FullPath, e.OldFullPath, FTFileSystemInfo.FTAction.Rename, FileLength(e.FullPath)))
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
@@ -77,10 +81,17 @@ Public Module FTPushFileSystem
 
     Private Sub OnFileDeleted(ByVal source As Object, ByVal e As FileSystemEventArgs)
         Try
-            System.Console.WriteLine("OnFileDeleted: " & e.Name)
+            RaiseEvent FileSystemChanged(New FTFileSystemInfo(e.Name, e.FullPath, FTFileSystemInfo.FTAction.Delete, 0))
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
     End Sub
+
+    ' A folder or a file already gone has no length
+    Private Function FileLength(ByVal path As String) As Long
+        Dim fiFileInfo As New System.IO.FileInfo(path)
+        If fiFileInfo.Exists Then Return fiFileInfo.Length
+        Return 0
+    End Function
 
 End Module
