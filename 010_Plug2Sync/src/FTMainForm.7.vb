@@ -544,7 +544,7 @@ Partial Public Class FTMainForm
     Private Sub TimerSwitchImmediateMode_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerSwitchImmediateMode.Tick
         Try
             If Me.InvokeRequired Then
-                Me.Invoke(New EventHandler(AddressOf TimerSaveSettings_Tick), New Object() {sender, e})
+                Me.Invoke(New EventHandler(AddressOf TimerSwitchImmediateMode_Tick), New Object() {sender, e})
                 Return
             End If
 
