@@ -718,14 +718,13 @@ Partial Public Class FTMainForm
                     ListDrives()
                     If Not ActiveDrive Is Nothing Then
 
-                        'We stop synchronization timer and immediate synchronizer will be handled by waiting_for_user_action event
-                        'This will be run only if immediate synchronization was running
-                        DisableImmediateMode()
-
                         ' The active drive is also dropped when its own type now reports
                         ' NoRootDirectory, even if the event names a different drive.
                         If e.DriveInfo.RootDirectory.FullName = ActiveDrive.DriveInfo.RootDirectory.FullName Or ActiveDrive.DriveInfo.DriveType = IO.DriveType.NoRootDirectory Then
                             'We unplugged synchronized device. 
+                            'We stop synchronization timer and immediate synchronizer will be handled by waiting_for_user_action event
+                            'This will be run only if immediate synchronization was running
+                            DisableImmediateMode()
                             ActiveDrive = Nothing
                             ' With no argument, this falls back to the last synced drive, or else
                             ' the first USB drive in the menu.
