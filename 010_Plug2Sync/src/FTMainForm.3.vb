@@ -581,6 +581,8 @@ Partial Public Class FTMainForm
 
     Private Sub CMainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
+            ' Mono raises Load again when ShowInTaskbar re-creates the window.
+            If IsLoaded OrElse TimerDelayedLoad.Enabled Then Exit Sub
             Dim HideMe As Boolean = False
 
             '-- Register for Vista/7 Application Restart Manager
