@@ -34,6 +34,8 @@ Namespace Global.JaldaRel.Synchronization
         Private WorkingPath As String
         Private DriveID As String
         Private IsTrial As Boolean
+        ' The thread that enabled the agent (the form's) starts the runs
+        Private EnablingContext As SynchronizationContext
 
         ' The filters that the form sets; the sync reads the same settings through GetFilterSettings.
         Private AppointmentsFilter As FTAppointmentsFilter
@@ -73,6 +75,7 @@ Namespace Global.JaldaRel.Synchronization
             Me.WorkingPath = driveLetter & "\"
             Me.DriveID = driveID
             Me.IsTrial = isTrial
+            EnablingContext = SynchronizationContext.Current
             Try
                 Session = New RDOSession
                 Session.Logon()
@@ -208,6 +211,22 @@ Namespace Global.JaldaRel.Synchronization
                     FTLog.Information(String.Format("Instant Outlook sync of {0} change(s).", Changes.Count))
                     Changes.Clear()
                 End SyncLock
+                If EnablingContext Is Nothing Then
+                    StartRun(Nothing)
+                Else
+                    EnablingContext.Post(AddressOf StartRun, Nothing)
+                End If
+            Catch ex As Exception
+                FTLog.Error(ex.Message)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Runs on the thread that enabled the agent (the form's), so that the run's reports reach it in order.
+        ''' </summary>
+        Private Sub StartRun(ByVal state As Object)
+            Try
+                If Not _Enabled OrElse IsWorking Then Exit Sub
                 RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(0, True))
                 Synchronizer = New Plug2Sync.FTMainSync
                 Synchronizer.Synchronize(WorkingPath, DriveID, New FTRootFolder() {}, True, Nothing, IsTrial)
