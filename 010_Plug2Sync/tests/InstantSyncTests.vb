@@ -1,0 +1,128 @@
+Imports System.Threading
+Imports JaldaRel.FileSyncCommon
+Imports Redemption
+
+''' <summary>
+''' Instant sync: after the first full sync (Sync Now) the main window switches instant mode on by itself,
+''' and its two agents carry each later change across without Sync being pressed.
+''' </summary>
+Public Class InstantSyncTests
+
+    Private LastSyncTimes As New List(Of Date)
+
+    ''' <summary>
+    ''' Pumps the window's messages until the condition holds or a minute has passed.
+    ''' </summary>
+    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim until As Date = Now.AddSeconds(60)
+        While Now < until
+            Application.DoEvents()
+            If condition() Then Return True
+            Thread.Sleep(100)
+        End While
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The main window on the test drive with only the given rows ticked and instant mode on in the
+    ''' options, after the Sync Now that makes the partnership.
+    ''' </summary>
+    Private Function StartInstant(ByVal drive As TestDrive, ByVal row As Integer) As FTMainForm
+        SettingsFormSettings.Default.UpdateInstantly = True
+        Dim form As New FTMainForm
+        form.Show()
+        Application.DoEvents()
+        ' The window's load picks a drive of its own
+        ActiveDrive = drive.Drive
+        For i As Integer = 0 To form.AllFolders.Items.Count - 1
+            form.AllFolders.Items(i).Checked = (i = row)
+        Next
+        form.SetDeviceMode(FTDeviceMode.device_connected)
+        form.btn_sync.PerformClick()
+        ' IsEstablished closes the shared connection, so it is asked only once the sync has ended
+        Assert.True(WaitFor(Function() Not form.IsBusy) AndAlso form.IsEstablished(drive.Drive.DrivePlug2SyncID), "The first full sync did not end.")
+        AddHandler form.ImmediateFileSyncAgent.OnLastSyncTimeUpdate, Sub(t As Date) LastSyncTimes.Add(t)
+        AddHandler form.ImmediateOutlookSyncAgent.OnLastSyncTimeUpdate, Sub(t As Date) LastSyncTimes.Add(t)
+        Return form
+    End Function
+
+    ''' <summary>
+    ''' Turns the agents off and lets a run going on end, with the window's handlers, before the window goes.
+    ''' </summary>
+    Private Shared Sub StopInstant(ByVal form As FTMainForm)
+        form.ImmediateOutlookSyncAgent.Disable()
+        form.ImmediateFileSyncAgent.Disable()
+        WaitFor(Function() Not form.ImmediateFileSyncAgent.IsWorking AndAlso Not form.ImmediateOutlookSyncAgent.IsWorking)
+        form.Dispose()
+    End Sub
+
+    Private Function LastSyncRaisedSince(ByVal time As Date) As Boolean
+        Return LastSyncTimes.Exists(Function(t) t >= time)
+    End Function
+
+    Private Shared Function FindItem(ByVal folder As RDOFolder, ByVal subject As String) As RDOMail
+        For Each item As RDOMail In folder.Items
+            If item.Subject = subject Then Return item
+        Next
+        For i As Integer = 1 To folder.Folders.Count
+            Dim found As RDOMail = FindItem(folder.Folders(i), subject)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ' Pictures, not My Documents: under Mono My Documents is the home folder, which holds the program's own files.
+    <Fact>
+    Public Sub AFileSavedInPicturesReachesTheDriveAndAChangeOnTheDriveComesBack()
+        Dim pictures As String = FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures)
+        Directory.CreateDirectory(pictures)
+        Using drive As New TestDrive()
+            Dim form As FTMainForm = StartInstant(drive, 3)
+            Try
+                Dim name As String = "instant-" & Guid.NewGuid().ToString("N") & ".txt"
+                Dim onPc As String = Path.Combine(pictures, name)
+                Dim onDrive As String = Path.Combine(FTFileSyncFolders.GetDriveFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures, drive.Drive.DriveLetter), name)
+
+                Dim saved As Date = Now
+                File.WriteAllText(onPc, "saved on the PC")
+                Assert.True(WaitFor(Function() File.Exists(onDrive) AndAlso LastSyncRaisedSince(saved)), "The file did not reach the drive.")
+                Assert.Equal("saved on the PC", File.ReadAllText(onDrive))
+
+                Dim changed As Date = Now
+                File.WriteAllText(onDrive, "changed on the drive")
+                Assert.True(WaitFor(Function() File.ReadAllText(onPc) = "changed on the drive" AndAlso LastSyncRaisedSince(changed)), "The change did not come back.")
+            Finally
+                StopInstant(form)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnItemAddedToTheProfileReachesTheDrivePstAndOneDeletedThereGoesFromIt()
+        Using drive As New TestDrive()
+            Dim form As FTMainForm = StartInstant(drive, 0)
+            Dim profile As New RDOSession
+            Dim drivePst As New RDOSession
+            Try
+                profile.Logon()
+                Dim driveStore As RDOStore = drivePst.LogonPstStore(Path.Combine(drive.Root, "Plug2Sync", "Outlook", FTGlobals.GetDefaultPstName(profile, "")))
+                Dim subject As String = "Instant " & Guid.NewGuid().ToString("N")
+
+                Dim added As Date = Now
+                Dim item As RDOMail = profile.GetDefaultFolder(rdoDefaultFolders.olFolderInbox).Items.Add("IPM.Note")
+                item.Subject = subject
+                item.Save()
+                Assert.True(WaitFor(Function() FindItem(driveStore.IPMRootFolder, subject) IsNot Nothing AndAlso LastSyncRaisedSince(added)), "The item did not reach the drive PST.")
+
+                Dim deleted As Date = Now
+                FindItem(driveStore.IPMRootFolder, subject).Delete()
+                Assert.True(WaitFor(Function() FindItem(profile.GetDefaultFolder(rdoDefaultFolders.olFolderInbox), subject) Is Nothing AndAlso LastSyncRaisedSince(deleted)), "The item deleted on the drive stayed in the profile.")
+            Finally
+                drivePst.Logoff()
+                profile.Logoff()
+                StopInstant(form)
+            End Try
+        End Using
+    End Sub
+
+End Class
