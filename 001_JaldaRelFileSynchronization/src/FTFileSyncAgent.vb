@@ -41,6 +41,15 @@ Namespace Global.JaldaRel.ImmediateSynchronization_Files
         Private CheckTimer As Timer
         ' The thread that enabled the agent (the form's) starts the runs, so progress reaches it in order
         Private EnablingContext As SynchronizationContext
+        ' The PC database, which every run writes: where a watched folder holds it (My Documents is the
+        ' home folder under Mono), its changes must not start the next run
+        Private PcDatabase As String
+
+        ''' <summary>
+        ''' Held by a run of either instant agent (this one, the Outlook one, JaldaRel.Synchronization.FTSyncAgent):
+        ''' both write the PC database through its one shared connection, so their runs go one at a time.
+        ''' </summary>
+        Public Shared ReadOnly RunLock As New SemaphoreSlim(1, 1)
 
         Private WithEvents FileSync As FTFolderSynchronization
         Private WithEvents FilesUpdater As FTFilesAplying
@@ -77,6 +86,7 @@ Namespace Global.JaldaRel.ImmediateSynchronization_Files
                 Me.FilterSettings = filters
                 Me.CustomFolders = customFolders
                 EnablingContext = SynchronizationContext.Current
+                PcDatabase = Path.GetFullPath(New System.Data.SQLite.SQLiteConnectionStringBuilder(FTDbHelper.SQLConnection.ConnectionString).DataSource.Replace("\"c, Path.DirectorySeparatorChar))
 
                 AddHandler FTPushFileSystem.FileSystemChanged, AddressOf FileSystem_Changed
                 FTPushFileSystem.Enable(GetWatchedFolders().ToArray())
@@ -154,7 +164,7 @@ Namespace Global.JaldaRel.ImmediateSynchronization_Files
 
         Private Sub FileSystem_Changed(ByVal change As FTFileSystemInfo)
             Try
-                If Not IsEnabled Then Return
+                If Not IsEnabled OrElse change.FullPath.StartsWith(PcDatabase) Then Return
                 If FTFileSyncFiles.IsExcludedExtension(New FileInfo(change.FullPath)) Then Return
                 SyncLock PendingChanges
                     PendingChanges(change.FullPath) = change
@@ -194,7 +204,8 @@ Namespace Global.JaldaRel.ImmediateSynchronization_Files
 
         Private Sub StartRun(ByVal state As Object)
             Try
-                If IsEnabled AndAlso Not Me.IsBusy Then Me.RunWorkerAsync()
+                ' While the Outlook agent runs the changes wait for a later tick
+                If IsEnabled AndAlso Not Me.IsBusy AndAlso RunLock.Wait(0) Then Me.RunWorkerAsync()
             Catch ex As Exception
                 FTLog.Error(ex.Message)
             Finally
@@ -245,6 +256,7 @@ Namespace Global.JaldaRel.ImmediateSynchronization_Files
                 FTLog.Error(ex.Message)
             End Try
             Me.ReportProgress(100, False)
+            RunLock.Release()
         End Sub
 
         Private Sub CancelEngine()

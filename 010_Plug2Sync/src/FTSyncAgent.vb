@@ -208,8 +208,6 @@ Namespace Global.JaldaRel.Synchronization
                     If Not _Enabled OrElse Changes.Count = 0 Then Exit Sub
                     ' A run in progress picks the changes up when it ends.
                     If IsWorking Then Exit Sub
-                    FTLog.Information(String.Format("Instant Outlook sync of {0} change(s).", Changes.Count))
-                    Changes.Clear()
                 End SyncLock
                 If EnablingContext Is Nothing Then
                     StartRun(Nothing)
@@ -227,6 +225,15 @@ Namespace Global.JaldaRel.Synchronization
         Private Sub StartRun(ByVal state As Object)
             Try
                 If Not _Enabled OrElse IsWorking Then Exit Sub
+                ' While the file agent runs the changes wait until they settle anew
+                If Not JaldaRel.ImmediateSynchronization_Files.FTFileSyncAgent.RunLock.Wait(0) Then
+                    SettleTimer.Change(SettleTime, Timeout.Infinite)
+                    Exit Sub
+                End If
+                SyncLock Changes
+                    FTLog.Information(String.Format("Instant Outlook sync of {0} change(s).", Changes.Count))
+                    Changes.Clear()
+                End SyncLock
                 RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(0, True))
                 Synchronizer = New Plug2Sync.FTMainSync
                 Synchronizer.Synchronize(WorkingPath, DriveID, New FTRootFolder() {}, True, Nothing, IsTrial)
@@ -240,6 +247,7 @@ Namespace Global.JaldaRel.Synchronization
         End Sub
 
         Private Sub Synchronizer_SyncComplete(ByVal syncStatus As Plug2Sync.FTMainSync.FTSyncStatus, ByVal enableImmediateMode As Boolean, ByVal isFilesWereDeleted As Boolean) Handles Synchronizer.SyncComplete
+            JaldaRel.ImmediateSynchronization_Files.FTFileSyncAgent.RunLock.Release()
             RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(100, False))
             If syncStatus = Plug2Sync.FTMainSync.FTSyncStatus.SyncComplete Then RaiseEvent OnLastSyncTimeUpdate(Date.Now)
             ' Changes that came during the run
