@@ -161,7 +161,7 @@ Partial Public Class FTMainForm
 
 #Region "Sync      "
 
-    Private Sub StartSynchronization()
+    Private Sub StartSynchronization(Optional ByVal Scheduled As Boolean = False)
 
         Dim SyncID As String = String.Empty
 
@@ -196,8 +196,8 @@ Partial Public Class FTMainForm
             End If
 
             ' A schedule is set when neither instant nor manual updating is on and at least one of
-            ' daily, weekly or monthly is set. In that case a manual start does nothing.
-            If IsTimerSet() Then
+            ' daily, weekly or monthly is set. In that case only the timer's own (Scheduled) start runs.
+            If Not Scheduled AndAlso IsTimerSet() Then
                 Exit Sub
             End If
 

@@ -70,7 +70,7 @@ Partial Public Class FTMainForm
                         ' this minute syncs and returns, so one tick never starts two syncs.
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -79,7 +79,7 @@ Partial Public Class FTMainForm
 200:                If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -88,7 +88,7 @@ Partial Public Class FTMainForm
 230:                If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -103,7 +103,7 @@ Partial Public Class FTMainForm
                         If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                             DisableImmediateMode()
                         Else
-                            StartSynchronization()
+                            StartSynchronization(True)
                         End If
                     End If
                 End If
@@ -390,10 +390,13 @@ Partial Public Class FTMainForm
             ' One-shot: stopped before opening the menu so it does not reopen on the next tick.
             PopupMenuTimer.Stop()
             ' Calls NotifyIcon's non-public ShowContextMenu to open the tray menu as a right-click
-            ' would. If the member is absent, GetMethod returns Nothing and Invoke throws, which
-            ' is logged.
+            ' would. Where the member is absent (Mono), the menu opens at the pointer instead.
             Dim MethodToReflect As System.Reflection.MethodInfo = GetType(System.Windows.Forms.NotifyIcon).GetMethod("ShowContextMenu", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
-            MethodToReflect.Invoke(NotifyIcon1, Nothing)
+            If MethodToReflect Is Nothing Then
+                TrayMenuStrip.Show(Cursor.Position, ToolStripDropDownDirection.AboveLeft)
+            Else
+                MethodToReflect.Invoke(NotifyIcon1, Nothing)
+            End If
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
