@@ -122,10 +122,10 @@ Partial Public Class FTMainForm
             ' rebuild.
             .Items.Clear()
 
-            ' Menu layout is fixed: the safe-remove item (disabled) comes first, then a separator,
-            ' then one item per drive with its FTDrive in Tag.
+            ' Menu layout is fixed: the safe-remove item (enabled as Actions > Safely Remove) comes
+            ' first, then a separator, then one item per drive with its FTDrive in Tag.
             With .Items.Add(MenuSafeRemove.Text)
-                .Enabled = False
+                .Enabled = MenuSafeRemove.Enabled
                 AddHandler .Click, AddressOf MenuSafeRemove_Click
             End With
 

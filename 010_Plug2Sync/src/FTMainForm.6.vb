@@ -358,6 +358,7 @@ Partial Public Class FTMainForm
                 Me.TopMost = False
 
                 Me.Show()
+                If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
                 Me.ShowInTaskbar = True
                 Me.Activate()
             End If

@@ -183,7 +183,9 @@ Partial Public Class FTMainForm
     End Sub
 
     Private Sub FTMainForm_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
-
+        ' Where the window manager minimises without an SC_MINIMIZE to WndProc (Mono on X11), the
+        ' window is hidden to the tray here; ShowMainWindow restores it.
+        If Me.WindowState = FormWindowState.Minimized Then HideMainWindow()
     End Sub
 
     ''' <summary>
