@@ -75,7 +75,7 @@ Partial Public Class FTMainForm
                                         Dim realCustomPath As String = FTDbProvider.GetFileFoldersRealPath(FilePath, ActiveDrive.DrivePlug2SyncID)
                                         If (IO.Directory.Exists(realCustomPath)) Then
                                             NoCustomFound = False
-                                            Process.Start(realCustomPath)
+                                            Process.Start("xdg-open", """" & realCustomPath & """")
                                         End If
                                     Else
                                         Exit For
@@ -95,8 +95,9 @@ Partial Public Class FTMainForm
                 ' here.
                 If (Not String.IsNullOrEmpty(FolderPath)) Then
                     If IO.Directory.Exists(FolderPath) Then
-                        ' If folder found try to open it in explorer
-                        Process.Start(FolderPath)
+                        ' If folder found open it in the desktop's file manager (xdg-open; Mono's shell
+                        ' execute does not open folders)
+                        Process.Start("xdg-open", """" & FolderPath & """")
                     End If
                 End If
 
