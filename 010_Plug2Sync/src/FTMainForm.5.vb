@@ -174,7 +174,7 @@ Partial Public Class FTMainForm
 
             ' A start is ignored without notice while the settings or what-I-sync windows are
             ' open, while a sync is busy, or when no drive is active.
-            If FormSettings.Visible Then Exit Sub
+            If My.Application.OpenForms.OfType(Of FormSettings).Any() Then Exit Sub
             If WhatISyncVisible Then Exit Sub
 
             If Me.IsBusy Then Exit Sub

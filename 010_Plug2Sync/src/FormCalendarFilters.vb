@@ -1,12 +1,13 @@
 Public Class FormCalendarFilters
     Private Sub FormCalendarFilters_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-100:        FillTexts()
-110:        FillSettings()
-120:        ModuleCategories.FillCategories(ListBoxCategories, SettingsCalendarFilter.Default)
+100:        FillSettings()
+110:        ModuleCategories.FillCategories(ListBoxCategories, SettingsCalendarFilter.Default)
+120:        FillTexts()
         Catch ex As Exception
-            ' FillTexts and FillSettings log before rethrowing, so one failure logs two lines and
-            ' the form still opens.
+            ' FillSettings and FillTexts log before rethrowing, so one failure logs two lines and
+            ' the form still opens; settings come first, so a failing text never leaves a
+            ' designer value for OK to save.
             JaldaRel.Log.FTLog.Error(ex.Message)
         End Try
     End Sub

@@ -9,9 +9,9 @@ Public Class FormContactFilters
     ''' </summary>
     Private Sub FormContactFilters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-100:        FillTexts()
-110:        FillSettings()
-120:        FillCategories(ListBoxCategories, SettingsContactFilter.Default)
+100:        FillSettings()
+110:        FillCategories(ListBoxCategories, SettingsContactFilter.Default)
+120:        FillTexts()
 
         Catch ex As Exception
             FTLog.Error(ex.Message)

@@ -102,6 +102,7 @@ Public Class FormCustomFoldersSettings
     Private Function IsFolderMarkedForSync(ByRef FolderPath As FTPathTextBox) As Boolean
         Try
             Dim VPath As String
+            If ActiveDrive Is Nothing Then Return True ' no drive: the folder is synced with none
             VPath = Database.FTDbProvider.GetFileFoldersVirtualPath(FolderPath.Path, ActiveDrive.DrivePlug2SyncID)
             If Not String.IsNullOrEmpty(VPath) Then
                 FolderPath.Select()
@@ -150,7 +151,7 @@ Public Class FormCustomFoldersSettings
             ' Only folders whose setting is empty get created here. A missing user-chosen folder
             ' is left for ValidateFolder to reject.
             Me.CreateDefaultFolders()   'If does not exist
-            Me.LoadTexts()
+            Try : Me.LoadTexts() : Catch ex As Exception : End Try ' logged there; settings still load
             Me.LoadSettings()
         Catch ex As Exception
             FTLog.Error(ex.Message)
@@ -239,8 +240,7 @@ Public Class FormCustomFoldersSettings
             EnumSubControls(Me)
         Catch ex As Exception
             FTLog.Error(ex.Message)
-            ' Rethrowing stops Load before LoadSettings runs. The outer handler then logs this
-            ' second message as well.
+            ' Load catches this and still loads the settings.
             Throw New Exception("Error have been already logged in FormDeletionOptions_FillTexts()")
         End Try
     End Sub
@@ -318,8 +318,8 @@ Public Class FormCustomFoldersSettings
     End Sub
 
     ''' <summary>
-    ''' Defaults are only shown here. They are checked, and the sync check applied, when OK is
-    ''' pressed.
+    ''' Defaults are shown here and their folders made. They are checked, and the sync check
+    ''' applied, when OK is pressed.
     ''' </summary>
     Private Sub ButtonSetToDefault_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSetToDefault.Click
         Me.TextBoxMyDocs.Path = FTCustomFolders.DefaultMyDocuments
@@ -327,6 +327,9 @@ Public Class FormCustomFoldersSettings
         Me.TextBoxMyPictures.Path = FTCustomFolders.DefaultMyPictures
         Me.TextBoxMyVideos.Path = FTCustomFolders.DefaultMyVideos
         Me.TextBoxOtherFolder.Path = FTCustomFolders.DefaultOther
+        For Each Box As FTPathTextBox In {TextBoxMyDocs, TextBoxMyMusic, TextBoxMyPictures, TextBoxMyVideos, TextBoxOtherFolder}
+            IO.Directory.CreateDirectory(Box.Path)
+        Next
     End Sub
 
     ''' <summary>

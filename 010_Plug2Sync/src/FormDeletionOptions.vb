@@ -2,10 +2,10 @@ Public Class FormDeletionOptions
 
     Private Sub FormDeletionOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            ' Both steps share one Try, so a failure in LoadTexts skips LoadSettings and leaves
-            ' designer defaults.
-            Call LoadTexts()
+            ' Settings come first, so a failure in LoadTexts never leaves designer defaults for OK
+            ' to save.
             Call LoadSettings()
+            Call LoadTexts()
         Catch ex As Exception
             Call JaldaRel.Log.FTLog.Error(ex.Message)
 

@@ -7,13 +7,13 @@ Public Class FormJournalFilters
         ' still opens.
         Try
             Dim pos As Integer = 100
-            FillTexts()
-
-            pos = 110
             FillSettings()
 
-            pos = 120
+            pos = 110
             FillCategories(ListBoxCategories, SettingsJournalFilter.Default)
+
+            pos = 120
+            FillTexts()
 
         Catch ex As Exception
             FTLog.Error(ex.Message)

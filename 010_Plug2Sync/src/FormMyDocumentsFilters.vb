@@ -45,8 +45,7 @@ Public Class FormMyDocumentsFilters
             EnumSubControls(CType(Me, Control))
         Catch ex As System.Exception
             FTLog.Error(ex.Message)
-            ' Rethrowing after logging makes the Load handler skip LoadSettings and SetCaption, so
-            ' the form opens with designer defaults.
+            ' Load catches this and still loads the settings and the caption.
             Throw New Exception("Error have been already logged in FormDeletionOptions_FillTexts()")
         End Try
     End Sub
@@ -193,7 +192,7 @@ Public Class FormMyDocumentsFilters
     Private Sub SaveSettings()
         Try
             ' A drive without an ID gets a new GUID before its filters are saved.
-            If String.IsNullOrEmpty(ActiveDrive.DrivePlug2SyncID) Then
+            If ActiveDrive IsNot Nothing AndAlso String.IsNullOrEmpty(ActiveDrive.DrivePlug2SyncID) Then
                 ActiveDrive.DrivePlug2SyncID = Guid.NewGuid.ToString()
             End If
             Dim sf = SettingsFileFilters.Default
@@ -256,8 +255,9 @@ Public Class FormMyDocumentsFilters
     Private Sub FormMyDocumentsFilters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             ' Order matters. LoadTexts sets the generic caption that SetCaption then replaces per
-            ' folder type, and it must run before LoadSettings puts text into the size box.
-            LoadTexts()
+            ' folder type, and it must run before LoadSettings puts text into the size box. A text
+            ' that fails is only logged, so the settings still load.
+            Try : LoadTexts() : Catch ex As Exception : End Try
             LoadSettings()
             SetCaption()
         Catch ex As Exception

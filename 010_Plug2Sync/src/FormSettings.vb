@@ -24,9 +24,10 @@ Public Class FormSettings
 
         Try
 
-            ' FillTexts and FillSettings log and rethrow. A failure stops the later steps here,
-            ' but the form still opens.
-            FillTexts()
+            ' FillTexts and FillSettings log and rethrow. A failing text is only logged, so the
+            ' settings still load; a failure in FillSettings stops the later steps here, but the
+            ' form still opens.
+            Try : FillTexts() : Catch ex As Exception : End Try
             ' Index 3 is the 30-minute entry. It stays selected unless FillSettings restores a
             ' saved hourly choice.
             ComboBoxTab1Every.SelectedIndex = 3
@@ -1065,6 +1066,7 @@ Public Class FormSettings
 
     Private Sub ButtonMyFavorites_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonMyFavorites.Click
         Try
+            FormMyDocumentsFilters.DataType = FTFileSyncFolders.FTSpecialFolders.Favorites
             FormMyDocumentsFilters.ShowDialog()
         Catch ex As Exception
             FTLog.Error(ex.Message)

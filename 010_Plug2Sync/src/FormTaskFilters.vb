@@ -12,9 +12,9 @@ Public Class FormTaskFilters
     ''' </summary>
     Private Sub FormTaskFilters_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-100:        FillTexts()
-110:        FillSettings()
-120:        ModuleCategories.FillCategories(ListBoxCategories, SettingsTaskFilter.Default)
+100:        FillSettings()
+110:        ModuleCategories.FillCategories(ListBoxCategories, SettingsTaskFilter.Default)
+120:        FillTexts()
         Catch ex As Exception
             JaldaRel.Log.FTLog.Error(ex.Message)
         End Try

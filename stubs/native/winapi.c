@@ -88,6 +88,8 @@ static char *ini_lookup(const char *section, const char *key, const char *file, 
     *text = all;
 
     int in_section = 0;
+    size_t keylen = strlen(key); /* blanks at the end of the key name are ignored, as Windows does */
+    while (keylen && isspace((unsigned char)key[keylen - 1])) keylen--;
     for (char *line = all; line && *line;) {
         char *eol = strpbrk(line, "\r\n");
         char *next = eol ? eol + 1 : NULL;
@@ -99,7 +101,7 @@ static char *ini_lookup(const char *section, const char *key, const char *file, 
         } else if (in_section) {
             char *eq = strchr(s, '=');
             char *k = trim(s, eq ? eq : s + strlen(s));
-            if (strcasecmp(k, key) == 0) {
+            if (strlen(k) == keylen && strncasecmp(k, key, keylen) == 0) {
                 char *v = eq ? eq + 1 : k + strlen(k); /* already trimmed at the line end */
                 while (isspace((unsigned char)*v)) v++;
                 size_t vl = strlen(v);
