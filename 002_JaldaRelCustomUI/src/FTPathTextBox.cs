@@ -25,7 +25,8 @@ namespace JaldaRel.CustomUI
                          specFolder < FTFileSyncFolders.FTSpecialFolders.Personal; ++specFolder)
                     {
                         string apath = FTFileSyncFolders.GetFolderPath(specFolder);
-                        if (path.StartsWith(apath))
+                        // A folder this system lacks ("") is no prefix of any path
+                        if (apath.Length > 0 && path.StartsWith(apath))
                         {
                             Text = path.Replace(apath, FTFileSyncFolders.FTSpecialFoldersNames[(int)specFolder]);
                             replace = true;
