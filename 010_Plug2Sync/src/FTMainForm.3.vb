@@ -122,7 +122,7 @@ Partial Public Class FTMainForm
                 ' if the change throws.
                 ListLoading = True
 
-                AllFolders.Items(0).Checked = (True)
+                AllFolders.Items(0).Checked = mWhatISync.IsEnabled
                 ListLoading = False
                 ' Disabling and then re-enabling restarts immediate mode with the selection just
                 ' saved.

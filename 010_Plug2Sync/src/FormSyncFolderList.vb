@@ -262,10 +262,10 @@ Public Class FormSyncFolderList
                     ' Assumes the virtual path starts with "{", one digit and "}". Substring(1, 1)
                     ' reads only that digit. A path under another category is re-rooted under the
                     ' OtherFolders prefix. Example: "{2}\Reports" becomes "\Reports" and then
-                    ' "{6}\Reports".
+                    ' "{7}\Reports".
                     If Convert.ToInt32(virtualPath.Substring(1, 1)) <> Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other) Then
                         virtualPath = virtualPath.Substring(3)
-                        virtualPath = String.Format("{{6}}{0}", virtualPath)
+                        virtualPath = String.Format("{{{0}}}{1}", Convert.ToInt32(JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other), virtualPath)
                     End If
                 End If
 
@@ -1269,6 +1269,8 @@ Public Class FormSyncFolderList
 
         Catch ex As Exception
             JaldaRel.Log.FTLog.Error(ex.Message)
+            ' Nothing was saved, so the dialog must not answer OK.
+            Me.DialogResult = Windows.Forms.DialogResult.None
         Finally
             Me.TreeViewFolders.IgnoreEvents = False
             Me.ButtonAddFolders.Enabled = True
@@ -1916,7 +1918,7 @@ Public Class FormSyncFolderList
     End Sub
 
     Private Sub ReevalFilters()
-        Dim Fc As Boolean = SettingsFileFilters.Default(Me.DataType)
+        Dim Fc As Boolean = SettingsFileFilters.Default.IsFilterEnabled(Me.DataType)
         Dim StateMap() As String
         Dim FilterOptions As String = ModuleGetStrings.GetString(Me.Name, "FilterStatus")
 

@@ -478,7 +478,9 @@ Public Class FormSyncOutlookList
                     If RefillTree Then Me.IgnoreCheckEvent = True
                     rootNode.Checked = Not IgnoredFolders.Item(pcStore.EntryID).IsIgnored
                 End If
-                If Not IgnoredFolders.ContainsKey(devStore.EntryID) Then
+                ' Without a drive store (its PST could not be opened) only the PC side decides.
+                If devStore Is Nothing Then
+                ElseIf Not IgnoredFolders.ContainsKey(devStore.EntryID) Then
                     ' After the PC entry above was added, Count is 1, so this adds only when that
                     ' add was skipped.
                     If IgnoredFolders.Count <= 0 Then
@@ -1429,6 +1431,8 @@ Public Class FormSyncOutlookList
             FillIngoredFolders()
         Catch ex As Exception
             FTLog.Error(ex.Message)
+            ' Nothing was saved, so the dialog must not answer OK.
+            Me.DialogResult = Windows.Forms.DialogResult.None
         End Try
     End Sub
 
