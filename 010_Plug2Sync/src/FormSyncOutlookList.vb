@@ -1160,9 +1160,18 @@ Public Class FormSyncOutlookList
                     BuildCheckedFolderCollection(myTreeNode, Collection)
                 Next
                 StepCode = 190
+                ' The rebuild finds the drive PSTs made for this dialog already there, so their
+                ' roots keep the mark that lets OK and Cancel remove them again.
+                Dim createdStores As New List(Of String)
+                For Each myTreeNode As TreeNode In Me.TreeViewOutlookFolders.Nodes
+                    If myTreeNode.Tag IsNot Nothing AndAlso CType(myTreeNode.Tag, FTNodeTag).StoreCreated Then createdStores.Add(myTreeNode.Name)
+                Next
                 ' A non-empty dictionary makes the rebuild use these states instead of the
                 ' database.
                 Me.FillFolderListEx(True, Collection)
+                For Each myTreeNode As TreeNode In Me.TreeViewOutlookFolders.Nodes
+                    If createdStores.Contains(myTreeNode.Name) Then CType(myTreeNode.Tag, FTNodeTag).StoreCreated = True
+                Next
                 StepCode = 215
             End If
         Catch ex As Exception

@@ -211,6 +211,23 @@ Public Class WhatISyncTests
     End Sub
 
     <Fact>
+    Public Sub ADrivePSTMadeForTheDialogGoesAgainWhenNothingUnderItIsTickedAfterShowOnlyMarked()
+        Dim session As New RDOSession
+        session.Logon()
+        session.Stores.AddPSTStore(Path.Combine(Profile, "Archive.pst"), 1, "Archive")
+        Dim drivePst As String = Path.Combine(Drive.Root, "Plug2Sync", "Outlook", "Archive.pst")
+        ClickWhatISync(Of FormSyncOutlookList)(FTSyncDataType.sync_data_outlook,
+            Sub(dialog)
+                Assert.True(File.Exists(drivePst))
+                Dim showMarked = CType(dialog.Controls.Find("CheckBoxShowMarked", True)(0), CheckBox)
+                showMarked.Checked = True
+                showMarked.Checked = False
+                PressOK(dialog)
+            End Sub)
+        Assert.False(File.Exists(drivePst))
+    End Sub
+
+    <Fact>
     Public Sub TheOutlookDialogListsTheDefaultStoreWhenTheDrivePSTCannotBeOpened()
         Directory.CreateDirectory(Path.Combine(Drive.Root, "Plug2Sync", "Outlook"))
         File.WriteAllText(Path.Combine(Drive.Root, "Plug2Sync", "Outlook", "Outlook.pst"), "damaged")
