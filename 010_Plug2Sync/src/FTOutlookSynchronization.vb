@@ -1148,6 +1148,7 @@ Imports JaldaRel.OutlookFilters
             Throw New Exception("Error have been already logged in FormMain_DefinePSTSQL()")
         Finally
             Try
+                If dbReader IsNot Nothing Then dbReader.Close()
                 If (SQLConnection.State = ConnectionState.Open) Then SQLConnection.Close()
             Catch
 
