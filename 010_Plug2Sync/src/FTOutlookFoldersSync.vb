@@ -1569,7 +1569,7 @@ Module FTOutlookFoldersSync
 770:                    .FolderID = FolderID
 775:                    .PrivateLeft = SensitivityLeft
 777:                    .PrivateRight = SensitivityRight
-779:                    .UnRead = SetUnRead(SyncDirection, UnReadLeft, UnReadRight)
+779:                    .UnRead = If(SetUnRead(SyncDirection, UnReadLeft, UnReadRight), 1, 0)
 782:                    .MessageClass = MessageClassLeft
                         .FolderLeftEntryID = FolderLeftEntryID
                         .FolderRightEntryID = FolderRightEntryID
