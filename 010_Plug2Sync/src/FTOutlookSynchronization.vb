@@ -417,7 +417,7 @@ Imports JaldaRel.OutlookFilters
                             ' Deleted Items and then return False. Reading these afterwards could
                             ' fail.
                             Dim subEntryID As String = Subfolder.EntryID, subFolderPath As String = Subfolder.FolderPath
-                            If SyncFolder(Subfolder, Store1, Store2, IgnoredFolders, Swap, SyncAllFolders, DriveDbProvider, SyncID) Then
+                            If SyncFolder(Subfolder, Store1, Store2, IgnoredFolders, Swap, SyncAllFolders, DriveDbProvider, DriveSyncID) Then
                                 '.. folder is synchronized
                                 Call DriveDbProvider.AddIgnoredFolder(Subfolder.EntryID, Subfolder.FolderPath, False, DriveSyncID)
                             Else

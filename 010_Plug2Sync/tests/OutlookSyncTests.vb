@@ -100,6 +100,54 @@ Public Class OutlookSyncTests
         Assert.Equal({"Plan"}, Subjects(inbox.Folders("Projects")))
         Assert.Empty(Subjects(DriveFolder("Calendar")))
         Assert.Equal(unreadTimes, {Find(inbox, "Unread").LastModificationTime, Find(DriveFolder("Inbox"), "Unread").LastModificationTime})
+        ' The drive database records the folder made on the PC for this store pair, so What I sync shows it synced.
+        Dim partners As Boolean
+        Using driveDb As New JaldaRel.DriveDatabase.FTDriveDbProvider(Drive.Root)
+            Dim records = driveDb.GetIgnoredFolders(JaldaRel.Helpers.FTOutlookProvider.GetStoreID(Session.Stores.DefaultStore), JaldaRel.Helpers.FTOutlookProvider.GetStoreID(DriveStore()), partners)
+            Assert.False(records(inbox.Folders("Projects").EntryID).IsIgnored)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheTrialSyncsOnlyTheDefaultFoldersOfTheDefaultStore()
+        Add(PCFolder(rdoDefaultFolders.olFolderInbox), "IPM.Note", "Mine")
+        Add(Session.Stores.DefaultStore.IPMRootFolder.Folders.Add("Custom", "IPF.Note"), "IPM.Note", "Extra")
+        Add(Session.Stores.AddPSTStore(Path.Combine(Profile, "Archive.pst")).IPMRootFolder.Folders.Add("Old", "IPF.Note"), "IPM.Note", "Archived")
+        Add(DriveStore("Archive.pst").IPMRootFolder.Folders.Add("Old", "IPF.Note"), "IPM.Note", "From drive")
+        Add(DriveStore("Work.pst").IPMRootFolder.Folders.Add("Work", "IPF.Note"), "IPM.Note", "Job")
+        RunSync(trial:=True)
+        Assert.Equal({"Mine"}, Subjects(DriveFolder("Inbox")))
+        Assert.Null(DriveStore().IPMRootFolder.Folders("Custom"))
+        Assert.Equal({"Archived"}, Subjects(Session.Stores.Item(2).IPMRootFolder.Folders("Old")))
+        Assert.Equal({"From drive"}, Subjects(DriveStore("Archive.pst").IPMRootFolder.Folders("Old")))
+        Assert.False(File.Exists(Path.Combine(Profile, "Work.pst")))
+    End Sub
+
+    <Fact>
+    Public Sub AFilterThatExcludesPrivateContactsKeepsThemOffTheDrive()
+        Dim contacts As RDOFolder = PCFolder(rdoDefaultFolders.olFolderContacts)
+        Add(contacts, "IPM.Contact", "Open")
+        Dim secret As RDOMail = Add(contacts, "IPM.Contact", "Secret")
+        secret.Sensitivity = 2
+        secret.Save()
+        ' As FormContactFilters saves it, for the active drive.
+        Dim filter As SettingsContactFilter = SettingsContactFilter.Default
+        filter.ExcludePrivateItems = True
+        filter.Save()
+        RunSync()
+        Assert.Equal({"Open"}, Subjects(DriveFolder("Contacts")))
+    End Sub
+
+    <Fact>
+    Public Sub ASecondRunWithNoChangeWritesNothing()
+        Add(PCFolder(rdoDefaultFolders.olFolderInbox), "IPM.Note", "Hello")
+        Add(PCFolder(rdoDefaultFolders.olFolderCalendar), "IPM.Appointment", "Meeting")
+        RunSync()
+        Dim files As String() = {Path.Combine(Profile, "Outlook.pst"), Path.Combine(Drive.Root, "Plug2Sync", "Outlook", "Outlook.pst")}
+        Dim times = files.Select(Function(f) File.GetLastWriteTimeUtc(f)).ToArray()
+        RunSync()
+        Assert.Equal(times, files.Select(Function(f) File.GetLastWriteTimeUtc(f)).ToArray())
+        Assert.All({NewItemsLeftCollection, NewItemsRightCollection, ModifiedItemsLeftCollection, ModifiedItemsRightCollection, NewPairsCollection, DeletesLeftCollection, DeletesRightCollection}, Sub(c) Assert.Equal(0, c.Count))
     End Sub
 
 End Class
