@@ -610,12 +610,12 @@ Imports JaldaRel.OutlookFilters
 
                                 Try
                                     Try
-                                        tmpFolder = GetFolderFromPath(Store1, dstRdoFolder1.FolderPath)
+                                        tmpFolder = GetFolderFromPath(Store2, dstRdoFolder1.FolderPath)
                                     Catch
                                     End Try
 
                                     If (tmpFolder Is Nothing) Then
-                                        tmpFolder = CreateFolder(Store1, Store2, dstRdoFolder1.FolderPath, GetRdoFolderTypeFromItemType(dstRdoFolder2.DefaultMessageClass))
+                                        tmpFolder = CreateFolder(Store2, Store1, dstRdoFolder1.FolderPath, GetRdoFolderTypeFromItemType(dstRdoFolder1.DefaultMessageClass))
                                     End If
 
                                     tmpFolderID = tmpFolder.EntryID
@@ -624,19 +624,19 @@ Imports JaldaRel.OutlookFilters
                                     Dim moveIndex As Integer = 1
                                     Dim moveFolderName As String = String.Empty
 
-                                    moveFolderName = SourceFolder.Name
+                                    moveFolderName = DestinationFolder.Name
 
-                                    ' At most 19 MoveTo attempts. After each failure the source is
+                                    ' At most 19 MoveTo attempts. After each failure the partner is
                                     ' renamed from its original name plus a counter, e.g.
                                     ' "Projects" becomes "Projects1", then "Projects2", up to
                                     ' "Projects19".
                                     Do Until moveIndex = 20
                                         Try
-                                            SourceFolder.MoveTo(tmpFolder)
+                                            DestinationFolder.MoveTo(tmpFolder)
                                             Exit Do
                                         Catch
                                         End Try
-                                        SourceFolder.Name = (moveFolderName & moveIndex.ToString())
+                                        DestinationFolder.Name = (moveFolderName & moveIndex.ToString())
                                         moveIndex += 1
                                     Loop
                                 Catch
@@ -646,9 +646,9 @@ Imports JaldaRel.OutlookFilters
                                     tmpFolder = Nothing
                                 End Try
 
-                                ' A source that ended up in Deleted Items loses its pair record,
+                                ' A partner moved into Deleted Items loses its pair record,
                                 ' so later runs no longer find its partner by ID.
-                                If (tmpFolderID = GetDeletedFolderEntryID(Store1)) Then
+                                If (tmpFolderID = GetDeletedFolderEntryID(Store2)) Then
                                     RemoveFolderMetadata(SourceFolder.EntryID, tmpRdoStoreID1, tmpRdoStoreID2, Me.DriveID, Swap)
                                 End If
                             End If
@@ -664,9 +664,9 @@ Imports JaldaRel.OutlookFilters
 
                                     Try
                                         If (index = 0) Then
-                                            SourceFolder.Name = srcFolderName
+                                            DestinationFolder.Name = srcFolderName
                                         Else
-                                            SourceFolder.Name = srcFolderName & index.ToString()
+                                            DestinationFolder.Name = srcFolderName & index.ToString()
                                         End If
 
                                         If (srcFolderName2 = SourceFolder.Name) Then Exit Do

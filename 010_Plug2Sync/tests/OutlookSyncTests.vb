@@ -109,6 +109,20 @@ Public Class OutlookSyncTests
     End Sub
 
     <Fact>
+    Public Sub AFolderRenamedAndAFolderMovedOnThePCAreRenamedAndMovedOnTheDrive()
+        Dim inbox As RDOFolder = PCFolder(rdoDefaultFolders.olFolderInbox)
+        Add(inbox.Folders.Add("Projects", "IPF.Note"), "IPM.Note", "Plan")
+        Add(inbox.Folders.Add("Old", "IPF.Note"), "IPM.Note", "Former")
+        RunSync()
+        inbox.Folders("Projects").Name = "Plans"
+        inbox.Folders("Old").MoveTo(PCFolder(rdoDefaultFolders.olFolderSentMail))
+        RunSync()
+        Assert.Equal({"Plan"}, Subjects(DriveFolder("Inbox\Plans")))
+        Assert.Equal({"Former"}, Subjects(DriveFolder("Sent Items\Old")))
+        Assert.Equal(1, DriveFolder("Inbox").Folders.Count)
+    End Sub
+
+    <Fact>
     Public Sub TheTrialSyncsOnlyTheDefaultFoldersOfTheDefaultStore()
         Add(PCFolder(rdoDefaultFolders.olFolderInbox), "IPM.Note", "Mine")
         Add(Session.Stores.DefaultStore.IPMRootFolder.Folders.Add("Custom", "IPF.Note"), "IPM.Note", "Extra")
