@@ -27,6 +27,7 @@ Public Class WhatISyncTests
         Main.Dispose()
         Drive.Dispose()
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Nothing)
+        If Directory.Exists(Profile) Then Directory.Delete(Profile, True)
     End Sub
 
     ''' <summary>Clicks the row's "What I Sync" link; while the dialog is shown, Act runs on it.</summary>
