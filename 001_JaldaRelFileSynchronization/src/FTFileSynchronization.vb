@@ -87,8 +87,10 @@ Imports JaldaRel.FileSyncCommon
                    ByVal SyncDirection As Int32, ByVal FolderID As Int64, _
                    ByVal SyncID As Int32, _
                    ByRef FileFilter As IFTFileFilter, ByVal Drive As String)
-        Me.FolderPath1 = FolderPath1
-        Me.FolderPath2 = FolderPath2
+        ' Kept as the system spells them (MONO_IOMAP turns \ into /), so that keys made with
+        ' Path.Combine(FolderPathX, name) match the FileInfo.FullName keys of the lists.
+        Me.FolderPath1 = New DirectoryInfo(FolderPath1).FullName
+        Me.FolderPath2 = New DirectoryInfo(FolderPath2).FullName
         Me.SyncDirection = SyncDirection
         Me.SyncID = SyncID
         Me.FolderID = FolderID
@@ -365,7 +367,7 @@ Imports JaldaRel.FileSyncCommon
 
                 'there is a conflict and user should decide what to do
                 'force solution is to take modified file
-                If FileInformation.LastWriteTime.ToUniversalTime > FTFileCollections.ModifiedFilesRight.Item(FileName2).LastWriteTime.ToUniversalTime Then
+                If FileInformation.LastWriteTime.ToUniversalTime > FTFileCollections.ModifiedFilesRight.Item(Path.Combine(FolderPath2, FileName2)).FileInfo.LastWriteTime.ToUniversalTime Then
                     Try
                         FTFileCollections.ModifiedFilesRight.Remove(Path.Combine(FolderPath2, FileName2))
                     Catch ex As Exception
@@ -416,7 +418,7 @@ Imports JaldaRel.FileSyncCommon
             If FTFileCollections.ModifiedFilesLeft.Contains(Path.Combine(FolderPath1, FileName1)) Then
                 'both files ware modified. there is a conflict and user should decide what to do
                 'force solution is to take modified file
-                If FileInformation.LastWriteTime.ToUniversalTime > FTFileCollections.ModifiedFilesLeft.Item(FileName1).LastWriteTime.ToUniversalTime Then
+                If FileInformation.LastWriteTime.ToUniversalTime > FTFileCollections.ModifiedFilesLeft.Item(Path.Combine(FolderPath1, FileName1)).FileInfo.LastWriteTime.ToUniversalTime Then
                     Try
                         FTFileCollections.ModifiedFilesLeft.Remove(Path.Combine(FolderPath1, FileName1))
                     Catch ex As Exception
@@ -601,6 +603,7 @@ Imports JaldaRel.FileSyncCommon
                     ' never reset, so callers must pass False. With no row, or after a logged
                     ' error, the file counts as unrecorded.
                     HasPair1 = True
+                    FilePath1 = FileName
                 End If
             End With
             SQLDataReader.Close()

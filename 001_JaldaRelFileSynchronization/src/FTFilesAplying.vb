@@ -232,8 +232,8 @@ Public Class FTFilesAplying
     End Enum
 
     ''' <summary>
-    ''' Records every new pair without copying any file and without reporting progress. Both stored
-    ''' times come from FileInfo1's write time.
+    ''' Records every new pair without reporting progress, after the newer file of the pair has
+    ''' replaced the older one. Both stored times come from FileInfo1's write time.
     ''' </summary>
     Private Sub ProcessNewPairs()
         Dim SQLCommand As New SQLiteCommand()
@@ -278,6 +278,14 @@ Public Class FTFilesAplying
                 Try
 230:                If ModifiedItem IsNot Nothing Then
 240:                    With ModifiedItem
+                            ' Same-name files written at other times: the newer one replaces the
+                            ' other, so both sides hold it before the pair is recorded.
+                            If .FileInfo1.LastWriteTime > .FileInfo2.LastWriteTime Then
+                                FTFileSyncFiles.CopyFile(.FileInfo1, .FileInfo2.DirectoryName)
+                            ElseIf .FileInfo1.LastWriteTime < .FileInfo2.LastWriteTime Then
+                                FTFileSyncFiles.CopyFile(.FileInfo2, .FileInfo1.DirectoryName)
+                                .FileInfo1.Refresh()
+                            End If
 250:                        If SQLParam1 IsNot Nothing Then
 260:                            SQLParam1.Value = ModifiedItem.FileInfo1.Name
                             Else

@@ -490,7 +490,7 @@ Public Class FTFolderSynchronization
     ''' </summary>
     Private Sub AddSyncedFolder(ByVal VirtualPath As String, ByVal FullName As String, ByRef FoldersToSync As Dictionary(Of String, FTSyncFolder), ByRef IgnoredFolders As Dictionary(Of String, FTIgnoredFolder), ByVal ParentSync As Boolean, ByRef ParentIsSyncing As Boolean, ByRef fileFilter As IFTFileFilter, ByVal RealPathDrive As String, ByVal FolderType As FTFileSyncFolders.FTSpecialFolders, ByRef CustomFolders As FTCustomFolders, Optional ByVal ParentPath As String = "")
         Try
-            If FTFileSyncFolders.IsPlug2SyncSpecialFolder(FullName, CustomFolders, Drive, FolderType) Then Exit Sub
+            If FTFileSyncFolders.IsSpecialFolder(FullName, CustomFolders, Drive, FolderType) Then Exit Sub
 
             If Not FoldersToSync.ContainsKey(VirtualPath) Then
                 If IgnoredFolders.ContainsKey(FullName) Then
@@ -676,7 +676,7 @@ Public Class FTFolderSynchronization
         Dim rootInfo As New IO.DirectoryInfo(FolderPath)
 
         If Not CustomFolders Is Nothing Then
-            If FTFileSyncFolders.IsPlug2SyncSpecialFolder(FolderPath, CustomFolders, Drive, FolderType) Then Return DirList
+            If FTFileSyncFolders.IsSpecialFolder(FolderPath, CustomFolders, Drive, FolderType) Then Return DirList
         End If
 
         If Not rootInfo Is Nothing Then

@@ -460,17 +460,19 @@ namespace JaldaRel.FileSyncCommon
                 if(plug2SyncSpecialFolders.Contains(folderPath))
                     return true;
 
+                // Another row's own folder (e.g. Pictures inside the home folder that is My Documents
+                // under Mono) is synced by that row only
                 if(folderType != FTSpecialFolders.Other)
                 {
                     if(folderType != FTSpecialFolders.Favorites && folderPath == GetFavorites())
                         return true;
-                    if(folderType != FTSpecialFolders.MyDocuments && folderPath == GetMyDocuments())
+                    if(folderType != FTSpecialFolders.MyDocuments && folderPath == GetFolderPath(FTSpecialFolders.MyDocuments).ToLower())
                         return true;
-                    if(folderType != FTSpecialFolders.MyMusic && folderPath == GetMyMusic())
+                    if(folderType != FTSpecialFolders.MyMusic && folderPath == GetFolderPath(FTSpecialFolders.MyMusic).ToLower())
                         return true;
-                    if(folderType != FTSpecialFolders.MyPictures && folderPath == GetMyPictures())
+                    if(folderType != FTSpecialFolders.MyPictures && folderPath == GetFolderPath(FTSpecialFolders.MyPictures).ToLower())
                         return true;
-                    if(folderType != FTSpecialFolders.MyVideos && folderPath == GetMyVideos())
+                    if(folderType != FTSpecialFolders.MyVideos && folderPath == GetFolderPath(FTSpecialFolders.MyVideos).ToLower())
                         return true;
                 }
             }

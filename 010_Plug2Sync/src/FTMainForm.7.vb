@@ -512,9 +512,10 @@ Partial Public Class FTMainForm
         Try
             ' The warning appears at most once. The flag is cleared and saved before showing, and
             ' an already open warning form is reused.
-            If FTMainSettings.Default.ShowDeletionWarning Then
-                FTMainSettings.Default.ShowDeletionWarning = False
-                FTMainSettings.Default.Save()
+            Dim Settings As FTMainSettings = FTMainSettings.Default
+            If Settings.ShowDeletionWarning Then
+                Settings.ShowDeletionWarning = False
+                Settings.Save()
                 If DeletionWarningForm Is Nothing Then
                     DeletionWarningForm = New FTDeletionWarningForm
                     DeletionWarningForm.Show(Me)

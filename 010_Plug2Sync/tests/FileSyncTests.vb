@@ -1,0 +1,165 @@
+Imports System.Diagnostics
+Imports System.Threading
+Imports JaldaRel.FileSyncCommon
+Imports JaldaRel.FileSynchronization
+Imports FT = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders
+
+''' <summary>
+''' The file sync job as the main window starts it: FTMainSync (and Sync Now) on a folder of the
+''' test home's Pictures, Music and Videos and a TestDrive, with the PC database from InitDB.
+''' </summary>
+Public Class FileSyncTests
+    Implements IDisposable
+
+    Private ReadOnly Drive As TestDrive
+    Private ReadOnly Name As String = Guid.NewGuid().ToString("N")
+    Private ReadOnly Pics As String = Path.Combine(FTFileSyncFolders.GetFolderPath(FT.MyPictures), Name)
+    Private ReadOnly DrivePics As String
+
+    Public Sub New()
+        InitDB(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "braveBex", "Plug2Sync"))
+        Drive = New TestDrive
+        DrivePics = PathOnDrive("[MyPictures]")
+        Directory.CreateDirectory(Pics)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Drive.Dispose()
+        For Each folder As FT In {FT.MyPictures, FT.MyMusic, FT.MyVideos}
+            If Directory.Exists(Path.Combine(FTFileSyncFolders.GetFolderPath(folder), Name)) Then Directory.Delete(Path.Combine(FTFileSyncFolders.GetFolderPath(folder), Name), True)
+        Next
+    End Sub
+
+    Private Function PathOnDrive(ByVal root As String) As String
+        Return Path.Combine(Drive.Root, "Plug2Sync", "Files", root, Name)
+    End Function
+
+    ''' <summary>Runs FTMainSync as StartSynchronization does, with the given rows ticked; returns the deleted-files flag.</summary>
+    Private Function Sync(ByVal ParamArray ticked() As FT) As Boolean
+        Dim rows() As FT = {FT.MyDocuments, FT.Favorites, FT.MyPictures, FT.MyMusic, FT.MyVideos, FT.Other}
+        Dim folders As FTCustomFolders
+        With SettingsFormCustomFolders.Default
+            folders = New FTCustomFolders("not_set", .MyDocsPath, .MyMusicPath, .MyPicsPath, .MyVideosPath, .MyOtherFoldersPath)
+        End With
+        Dim status As FTMainSync.FTSyncStatus = FTMainSync.FTSyncStatus.SyncFailed
+        Dim deleted As Boolean
+        Using done As New ManualResetEvent(False)
+            Dim main As New FTMainSync
+            AddHandler main.SyncComplete, Sub(s, immediate, filesDeleted)
+                                              status = s
+                                              deleted = filesDeleted
+                                              done.Set()
+                                          End Sub
+            main.Synchronize(Drive.Root, Drive.Drive.DrivePlug2SyncID, rows.Select(Function(t) New FTRootFolder(t, ticked.Contains(t))).ToArray(), False, folders, True)
+            Assert.True(done.WaitOne(60000), "The sync did not end.")
+        End Using
+        Assert.Equal(FTMainSync.FTSyncStatus.SyncComplete, status)
+        Return deleted
+    End Function
+
+    Private Shared Sub Write(ByVal file As String, ByVal text As String, ByVal minutes As Integer)
+        IO.File.WriteAllText(file, text)
+        IO.File.SetLastWriteTime(file, Date.Now.AddMinutes(minutes))
+    End Sub
+
+    <Fact>
+    Public Sub FilesGoToTheDriveAndBackAndANoChangeRunCopiesNothing()
+        Write(Path.Combine(Pics, "a.txt"), "from pc", -5)
+        Sync(FT.MyPictures, FT.Favorites)
+        Assert.Equal("from pc", File.ReadAllText(Path.Combine(DrivePics, "a.txt")))
+
+        Write(Path.Combine(DrivePics, "b.txt"), "from drive", -5)
+        Write(Path.Combine(Pics, "a.txt"), "changed on pc", 0)
+        Sync(FT.MyPictures, FT.Favorites)
+        Assert.Equal("from drive", File.ReadAllText(Path.Combine(Pics, "b.txt")))
+        Assert.Equal("changed on pc", File.ReadAllText(Path.Combine(DrivePics, "a.txt")))
+
+        Sync(FT.MyPictures, FT.Favorites)
+        Assert.Equal(0, NewFilesLeft.Count + NewFilesRight.Count + ModifiedFilesLeft.Count + ModifiedFilesRight.Count + NewPairs.Count + DeletesFilesLeft.Count + DeletesFilesRight.Count)
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub AFileDeletedOnOneSideIsDeletedOnTheOther(ByVal permanently As Boolean)
+        Dim options = SettingsFormDeletionOptions.Default
+        options.DeleteOnCurrent = True
+        options.DeleteOnDrive = True
+        options.DeleteFilesPermanently = permanently
+        options.Save()
+        Write(Path.Combine(Pics, "pc.txt"), "1", -5)
+        Write(Path.Combine(Pics, "drive.txt"), "2", -5)
+        Assert.False(Sync(FT.MyPictures))
+
+        File.Delete(Path.Combine(Pics, "pc.txt"))
+        File.Delete(Path.Combine(DrivePics, "drive.txt"))
+        Assert.True(Sync(FT.MyPictures))
+        Assert.False(File.Exists(Path.Combine(DrivePics, "pc.txt")))
+        Assert.False(File.Exists(Path.Combine(Pics, "drive.txt")))
+    End Sub
+
+    <Theory>
+    <InlineData(10, 20, "drive")>
+    <InlineData(20, 10, "pc")>
+    Public Sub WhenBothSidesChangedTheNewerCopyWins(ByVal pcMinutes As Integer, ByVal driveMinutes As Integer, ByVal winner As String)
+        Write(Path.Combine(Pics, "c.txt"), "old", -60)
+        Write(Path.Combine(Pics, "pair.txt"), "pc", pcMinutes - 60)
+        Directory.CreateDirectory(DrivePics)
+        Write(Path.Combine(DrivePics, "pair.txt"), "drive", driveMinutes - 60)
+        Sync(FT.MyPictures)
+        Assert.Equal(winner, File.ReadAllText(Path.Combine(Pics, "pair.txt")))
+        Assert.Equal(winner, File.ReadAllText(Path.Combine(DrivePics, "pair.txt")))
+
+        Write(Path.Combine(Pics, "c.txt"), "pc", pcMinutes)
+        Write(Path.Combine(DrivePics, "c.txt"), "drive", driveMinutes)
+        Sync(FT.MyPictures)
+        Assert.Equal(winner, File.ReadAllText(Path.Combine(Pics, "c.txt")))
+        Assert.Equal(winner, File.ReadAllText(Path.Combine(DrivePics, "c.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub SyncNowSyncsTheTickedRowsShowsTheTimeAndWarnsOfDeletionsOnce()
+        Dim music As String = Path.Combine(FTFileSyncFolders.GetFolderPath(FT.MyMusic), Name)
+        Dim videos As String = Path.Combine(FTFileSyncFolders.GetFolderPath(FT.MyVideos), Name)
+        Directory.CreateDirectory(music)
+        Directory.CreateDirectory(videos)
+        Write(Path.Combine(Pics, "p.txt"), "p", -5)
+        Write(Path.Combine(music, "m.txt"), "m", -5)
+        Write(Path.Combine(videos, "v.txt"), "v", -5)
+        Using form As New FTMainForm
+            form.Show()
+            Application.DoEvents()
+            ' The drive is chosen from the drive menu, as the user does
+            form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = Drive.Root).PerformClick()
+            For i As Integer = 0 To 6
+                form.AllFolders.Items(i).Checked = (i = FTSyncDataType.sync_data_pics OrElse i = FTSyncDataType.sync_data_music)
+            Next
+            SyncNow(form)
+            Assert.True(File.Exists(Path.Combine(DrivePics, "p.txt")))
+            Assert.True(File.Exists(Path.Combine(PathOnDrive("[MyMusic]"), "m.txt")))
+            Assert.False(Directory.Exists(PathOnDrive("[MyVideos]")))
+            Assert.StartsWith(GetString("FTMainForm", "LastSync"), form.device_last_sync_caption.Text)
+            Assert.Empty(form.OwnedForms)
+
+            File.Delete(Path.Combine(Pics, "p.txt"))
+            SyncNow(form)
+            Assert.IsType(Of FTDeletionWarningForm)(form.OwnedForms.Single())
+            form.OwnedForms.Single().Close()
+            File.Delete(Path.Combine(music, "m.txt"))
+            SyncNow(form)
+            Assert.Empty(form.OwnedForms)
+            Assert.False(File.Exists(Path.Combine(PathOnDrive("[MyMusic]"), "m.txt")))
+        End Using
+    End Sub
+
+    Private Shared Sub SyncNow(ByVal form As FTMainForm)
+        form.btn_sync.PerformClick()
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        Do While form.IsBusy AndAlso clock.ElapsedMilliseconds < 60000
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+        Application.DoEvents()
+    End Sub
+
+End Class
