@@ -124,8 +124,15 @@ namespace JaldaRel.FileSyncCommon
             catch (System.IO.IOException e)
             {
                 FTLog.Error(e.Message);
-                if (System.Runtime.InteropServices.Marshal.GetHRForException(e) == -2147024784)
+                // Disk full: ERROR_DISK_FULL on Windows, the raw ENOSPC (28) under Mono
+                int hr = System.Runtime.InteropServices.Marshal.GetHRForException(e);
+                if (hr == -2147024784 || hr == 28)
+                {
+                    // The part copied so far is removed, as Windows does, so that a later run does
+                    // not take it for a newer copy
+                    File.Delete(Path.Combine(folderPath, fileInfo.Name));
                     throw new OutOfDiskSpaceException(e.Message, e.InnerException);
+                }
             }
             catch (System.Exception e)
             {

@@ -118,6 +118,30 @@ Public Class FileSyncTests
     End Sub
 
     <Fact>
+    Public Sub AFullDriveStopsTheCopiesAndTheNextRunAfterFreeingSpaceCompletesThem()
+        Dim big(3000000) As Byte
+        Call New Random(7).NextBytes(big)
+        File.WriteAllBytes(Path.Combine(Pics, "a.bin"), big)
+        Write(Path.Combine(Pics, "b.txt"), "b", 0)
+        Dim filler As String = Path.Combine(Drive.Root, "filler")
+        Using stream As New FileStream(filler, FileMode.Create)
+            Dim block(1048575) As Byte
+            Do While New DriveInfo(Drive.Root).AvailableFreeSpace > 2000000
+                stream.Write(block, 0, block.Length)
+                stream.Flush(True)
+            Loop
+        End Using
+        Sync(FT.MyPictures)
+        Assert.False(File.Exists(Path.Combine(DrivePics, "b.txt")))
+
+        File.Delete(filler)
+        Sync(FT.MyPictures)
+        Assert.Equal(big, File.ReadAllBytes(Path.Combine(Pics, "a.bin")))
+        Assert.Equal(big, File.ReadAllBytes(Path.Combine(DrivePics, "a.bin")))
+        Assert.True(File.Exists(Path.Combine(DrivePics, "b.txt")))
+    End Sub
+
+    <Fact>
     Public Sub SyncNowSyncsTheTickedRowsShowsTheTimeAndWarnsOfDeletionsOnce()
         Dim music As String = Path.Combine(FTFileSyncFolders.GetFolderPath(FT.MyMusic), Name)
         Dim videos As String = Path.Combine(FTFileSyncFolders.GetFolderPath(FT.MyVideos), Name)
