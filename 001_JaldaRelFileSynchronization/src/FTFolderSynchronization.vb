@@ -242,6 +242,8 @@ Public Class FTFolderSynchronization
 
                                 RealPathDrive = FTFileSyncFolders.GetDriveRealEntryPath(CustomFolder, Me.Drive, RootDir.Type, CustomFolder)
 
+                                ' Each custom folder's subfolders follow that folder's own tick
+                                ParentIsSyncing = False
                                 Me.AddSyncedFolder(CustomFolder, PCFolder, SyncFoldersPC, IgnoredFolders, ParentSync, ParentIsSyncing, filter, String.Empty, RootDir.Type, SettingsCustomFolders)
 
                                 ' Passing Nothing for the custom folders means GetDirInfos skips

@@ -276,7 +276,8 @@ namespace JaldaRel.FileSyncCommon
             {
                 string root = customFolders.GetFolderPath(folderType);
 
-                int index = entryPath.LastIndexOf("\\");
+                // Everything after "{n}\" is kept, middle folders too
+                int index = entryPath.IndexOf("\\");
                 
                 if (index > 0)
                 {

@@ -118,6 +118,37 @@ Public Class FileSyncTests
     End Sub
 
     <Fact>
+    Public Sub CustomFoldersFollowTheirOwnTickAndComeBackWhole()
+        Dim custom As String = Path.Combine(Path.GetTempPath(), "plug2sync-custom-" & Name)
+        Dim back As String = Path.Combine(FTCustomFolders.DefaultOther, Name)
+        Directory.CreateDirectory(Path.Combine(custom, "One"))
+        Directory.CreateDirectory(Path.Combine(custom, "Two", "Sub"))
+        Write(Path.Combine(custom, "One", "x.txt"), "x", -5)
+        Write(Path.Combine(custom, "Two", "Sub", "y.txt"), "y", -5)
+        Sync()
+        ' As the "What I sync" dialog saves them: two custom folders of Other Folders, the second
+        ' unticked, and one that only the drive has, made on another PC
+        Using db As New JaldaRel.DriveDatabase.FTDriveDbProvider(Drive.Root)
+            Dim syncID As Integer = db.AddSyncID(JaldaRel.Log.FTLog.ComputerID, Drive.Drive.DrivePlug2SyncID)
+            For Each folder As String In {"One", "Two"}
+                db.AddCustomFolder("{6}\" & folder, FT.Other)
+                JaldaRel.Database.FTDbProvider.AddFileFoldersMetadata("{6}\" & folder, Path.Combine(custom, folder), Drive.Drive.DrivePlug2SyncID)
+                db.AddIgnoredFolderFiles(Path.Combine(custom, folder), folder = "Two", syncID, FT.Other, "{6}\" & folder)
+            Next
+            db.AddCustomFolder("{6}\" & Name & "\B", FT.Other)
+        End Using
+        FTFileSyncFolders.CheckDirectory(FTFileSyncFolders.GetDriveRealEntryPath("{6}\One", Drive.Root, FT.Other))
+        FTFileSyncFolders.CheckDirectory(FTFileSyncFolders.GetDriveRealEntryPath("{6}\" & Name & "\B", Drive.Root, FT.Other))
+        Write(Path.Combine(FTFileSyncFolders.GetDriveRealEntryPath("{6}\" & Name & "\B", Drive.Root, FT.Other), "z.txt"), "z", -5)
+        Sync(FT.Other)
+        Directory.Delete(custom, True)
+        Dim onDrive() As String = Directory.GetFiles(Path.Combine(Drive.Root, "Plug2Sync", "Files"), "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
+        Assert.Equal({"x.txt", "z.txt"}, onDrive)
+        Assert.True(File.Exists(Path.Combine(back, "B", "z.txt")))
+        Directory.Delete(back, True)
+    End Sub
+
+    <Fact>
     Public Sub AFullDriveStopsTheCopiesAndTheNextRunAfterFreeingSpaceCompletesThem()
         Dim big(3000000) As Byte
         Call New Random(7).NextBytes(big)
