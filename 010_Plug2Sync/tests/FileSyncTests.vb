@@ -65,16 +65,18 @@ Public Class FileSyncTests
     <Fact>
     Public Sub FilesGoToTheDriveAndBackAndANoChangeRunCopiesNothing()
         Write(Path.Combine(Pics, "a.txt"), "from pc", -5)
-        Sync(FT.MyPictures, FT.Favorites)
+        Sync(FT.MyDocuments, FT.MyPictures, FT.Favorites)
         Assert.Equal("from pc", File.ReadAllText(Path.Combine(DrivePics, "a.txt")))
 
         Write(Path.Combine(DrivePics, "b.txt"), "from drive", -5)
         Write(Path.Combine(Pics, "a.txt"), "changed on pc", 0)
-        Sync(FT.MyPictures, FT.Favorites)
+        Sync(FT.MyDocuments, FT.MyPictures, FT.Favorites)
         Assert.Equal("from drive", File.ReadAllText(Path.Combine(Pics, "b.txt")))
         Assert.Equal("changed on pc", File.ReadAllText(Path.Combine(DrivePics, "a.txt")))
 
-        Sync(FT.MyPictures, FT.Favorites)
+        Sync(FT.MyDocuments, FT.MyPictures, FT.Favorites)
+        ' The home folder is My Documents under Mono: the program's own data and the Pictures row's folder stay out of it
+        Assert.Empty(Directory.GetDirectories(Path.Combine(Drive.Root, "Plug2Sync", "Files", "[MyDocuments]")).Select(Function(d) Path.GetFileName(d)).Intersect({".config", "Pictures"}))
         Assert.Equal(0, NewFilesLeft.Count + NewFilesRight.Count + ModifiedFilesLeft.Count + ModifiedFilesRight.Count + NewPairs.Count + DeletesFilesLeft.Count + DeletesFilesRight.Count)
     End Sub
 
