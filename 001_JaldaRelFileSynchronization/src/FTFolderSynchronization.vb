@@ -242,6 +242,8 @@ Public Class FTFolderSynchronization
 
                                 RealPathDrive = FTFileSyncFolders.GetDriveRealEntryPath(CustomFolder, Me.Drive, RootDir.Type, CustomFolder)
 
+                                ' Each custom folder's subfolders follow that folder's own tick
+                                ParentIsSyncing = False
                                 Me.AddSyncedFolder(CustomFolder, PCFolder, SyncFoldersPC, IgnoredFolders, ParentSync, ParentIsSyncing, filter, String.Empty, RootDir.Type, SettingsCustomFolders)
 
                                 ' Passing Nothing for the custom folders means GetDirInfos skips
@@ -490,7 +492,7 @@ Public Class FTFolderSynchronization
     ''' </summary>
     Private Sub AddSyncedFolder(ByVal VirtualPath As String, ByVal FullName As String, ByRef FoldersToSync As Dictionary(Of String, FTSyncFolder), ByRef IgnoredFolders As Dictionary(Of String, FTIgnoredFolder), ByVal ParentSync As Boolean, ByRef ParentIsSyncing As Boolean, ByRef fileFilter As IFTFileFilter, ByVal RealPathDrive As String, ByVal FolderType As FTFileSyncFolders.FTSpecialFolders, ByRef CustomFolders As FTCustomFolders, Optional ByVal ParentPath As String = "")
         Try
-            If FTFileSyncFolders.IsPlug2SyncSpecialFolder(FullName, CustomFolders, Drive, FolderType) Then Exit Sub
+            If FTFileSyncFolders.IsSpecialFolder(FullName, CustomFolders, Drive, FolderType) Then Exit Sub
 
             If Not FoldersToSync.ContainsKey(VirtualPath) Then
                 If IgnoredFolders.ContainsKey(FullName) Then
@@ -676,7 +678,7 @@ Public Class FTFolderSynchronization
         Dim rootInfo As New IO.DirectoryInfo(FolderPath)
 
         If Not CustomFolders Is Nothing Then
-            If FTFileSyncFolders.IsPlug2SyncSpecialFolder(FolderPath, CustomFolders, Drive, FolderType) Then Return DirList
+            If FTFileSyncFolders.IsSpecialFolder(FolderPath, CustomFolders, Drive, FolderType) Then Return DirList
         End If
 
         If Not rootInfo Is Nothing Then
