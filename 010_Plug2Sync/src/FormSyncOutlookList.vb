@@ -478,7 +478,9 @@ Public Class FormSyncOutlookList
                     If RefillTree Then Me.IgnoreCheckEvent = True
                     rootNode.Checked = Not IgnoredFolders.Item(pcStore.EntryID).IsIgnored
                 End If
-                If Not IgnoredFolders.ContainsKey(devStore.EntryID) Then
+                ' Without a drive store (its PST could not be opened) only the PC side decides.
+                If devStore Is Nothing Then
+                ElseIf Not IgnoredFolders.ContainsKey(devStore.EntryID) Then
                     ' After the PC entry above was added, Count is 1, so this adds only when that
                     ' add was skipped.
                     If IgnoredFolders.Count <= 0 Then
@@ -1158,9 +1160,18 @@ Public Class FormSyncOutlookList
                     BuildCheckedFolderCollection(myTreeNode, Collection)
                 Next
                 StepCode = 190
+                ' The rebuild finds the drive PSTs made for this dialog already there, so their
+                ' roots keep the mark that lets OK and Cancel remove them again.
+                Dim createdStores As New List(Of String)
+                For Each myTreeNode As TreeNode In Me.TreeViewOutlookFolders.Nodes
+                    If myTreeNode.Tag IsNot Nothing AndAlso CType(myTreeNode.Tag, FTNodeTag).StoreCreated Then createdStores.Add(myTreeNode.Name)
+                Next
                 ' A non-empty dictionary makes the rebuild use these states instead of the
                 ' database.
                 Me.FillFolderListEx(True, Collection)
+                For Each myTreeNode As TreeNode In Me.TreeViewOutlookFolders.Nodes
+                    If createdStores.Contains(myTreeNode.Name) Then CType(myTreeNode.Tag, FTNodeTag).StoreCreated = True
+                Next
                 StepCode = 215
             End If
         Catch ex As Exception
@@ -1429,6 +1440,8 @@ Public Class FormSyncOutlookList
             FillIngoredFolders()
         Catch ex As Exception
             FTLog.Error(ex.Message)
+            ' Nothing was saved, so the dialog must not answer OK.
+            Me.DialogResult = Windows.Forms.DialogResult.None
         End Try
     End Sub
 
