@@ -75,7 +75,7 @@ Partial Public Class FTMainForm
                                         Dim realCustomPath As String = FTDbProvider.GetFileFoldersRealPath(FilePath, ActiveDrive.DrivePlug2SyncID)
                                         If (IO.Directory.Exists(realCustomPath)) Then
                                             NoCustomFound = False
-                                            Process.Start(realCustomPath)
+                                            Process.Start("xdg-open", """" & realCustomPath & """")
                                         End If
                                     Else
                                         Exit For
@@ -95,8 +95,9 @@ Partial Public Class FTMainForm
                 ' here.
                 If (Not String.IsNullOrEmpty(FolderPath)) Then
                     If IO.Directory.Exists(FolderPath) Then
-                        ' If folder found try to open it in explorer
-                        Process.Start(FolderPath)
+                        ' If folder found open it in the desktop's file manager (xdg-open; Mono's shell
+                        ' execute does not open folders)
+                        Process.Start("xdg-open", """" & FolderPath & """")
                     End If
                 End If
 
@@ -161,7 +162,7 @@ Partial Public Class FTMainForm
 
 #Region "Sync      "
 
-    Private Sub StartSynchronization()
+    Private Sub StartSynchronization(Optional ByVal Scheduled As Boolean = False)
 
         Dim SyncID As String = String.Empty
 
@@ -174,7 +175,7 @@ Partial Public Class FTMainForm
 
             ' A start is ignored without notice while the settings or what-I-sync windows are
             ' open, while a sync is busy, or when no drive is active.
-            If FormSettings.Visible Then Exit Sub
+            If My.Application.OpenForms.OfType(Of FormSettings).Any() Then Exit Sub
             If WhatISyncVisible Then Exit Sub
 
             If Me.IsBusy Then Exit Sub
@@ -196,8 +197,8 @@ Partial Public Class FTMainForm
             End If
 
             ' A schedule is set when neither instant nor manual updating is on and at least one of
-            ' daily, weekly or monthly is set. In that case a manual start does nothing.
-            If IsTimerSet() Then
+            ' daily, weekly or monthly is set. In that case only the timer's own (Scheduled) start runs.
+            If Not Scheduled AndAlso IsTimerSet() Then
                 Exit Sub
             End If
 

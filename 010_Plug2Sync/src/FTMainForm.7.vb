@@ -70,7 +70,7 @@ Partial Public Class FTMainForm
                         ' this minute syncs and returns, so one tick never starts two syncs.
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -79,7 +79,7 @@ Partial Public Class FTMainForm
 200:                If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -88,7 +88,7 @@ Partial Public Class FTMainForm
 230:                If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                         DisableImmediateMode()
                     Else
-                        StartSynchronization()
+                        StartSynchronization(True)
                     End If
                     Return
                 End If
@@ -103,7 +103,7 @@ Partial Public Class FTMainForm
                         If IsEstablished(ActiveDrive.DrivePlug2SyncID) = False Then
                             DisableImmediateMode()
                         Else
-                            StartSynchronization()
+                            StartSynchronization(True)
                         End If
                     End If
                 End If
@@ -183,7 +183,9 @@ Partial Public Class FTMainForm
     End Sub
 
     Private Sub FTMainForm_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
-
+        ' Where the window manager minimises without an SC_MINIMIZE to WndProc (Mono on X11), the
+        ' window is hidden to the tray here; ShowMainWindow restores it.
+        If Me.WindowState = FormWindowState.Minimized Then HideMainWindow()
     End Sub
 
     ''' <summary>
@@ -390,10 +392,13 @@ Partial Public Class FTMainForm
             ' One-shot: stopped before opening the menu so it does not reopen on the next tick.
             PopupMenuTimer.Stop()
             ' Calls NotifyIcon's non-public ShowContextMenu to open the tray menu as a right-click
-            ' would. If the member is absent, GetMethod returns Nothing and Invoke throws, which
-            ' is logged.
+            ' would. Where the member is absent (Mono), the menu opens at the pointer instead.
             Dim MethodToReflect As System.Reflection.MethodInfo = GetType(System.Windows.Forms.NotifyIcon).GetMethod("ShowContextMenu", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
-            MethodToReflect.Invoke(NotifyIcon1, Nothing)
+            If MethodToReflect Is Nothing Then
+                TrayMenuStrip.Show(Cursor.Position, ToolStripDropDownDirection.AboveLeft)
+            Else
+                MethodToReflect.Invoke(NotifyIcon1, Nothing)
+            End If
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
@@ -512,9 +517,10 @@ Partial Public Class FTMainForm
         Try
             ' The warning appears at most once. The flag is cleared and saved before showing, and
             ' an already open warning form is reused.
-            If FTMainSettings.Default.ShowDeletionWarning Then
-                FTMainSettings.Default.ShowDeletionWarning = False
-                FTMainSettings.Default.Save()
+            Dim Settings As FTMainSettings = FTMainSettings.Default
+            If Settings.ShowDeletionWarning Then
+                Settings.ShowDeletionWarning = False
+                Settings.Save()
                 If DeletionWarningForm Is Nothing Then
                     DeletionWarningForm = New FTDeletionWarningForm
                     DeletionWarningForm.Show(Me)
