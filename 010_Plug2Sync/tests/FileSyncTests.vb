@@ -50,7 +50,7 @@ Public Class FileSyncTests
                                               deleted = filesDeleted
                                               done.Set()
                                           End Sub
-            main.Synchronize(Drive.Root, Drive.Drive.DrivePlug2SyncID, rows.Select(Function(t) New FTRootFolder(t, ticked.Contains(t))).ToArray(), False, folders, True)
+            StartSync(main, Drive.Root, Drive.Drive.DrivePlug2SyncID, rows.Select(Function(t) New FTRootFolder(t, ticked.Contains(t))).ToArray(), False, folders, True)
             Assert.True(done.WaitOne(60000), "The sync did not end.")
         End Using
         Assert.Equal(FTMainSync.FTSyncStatus.SyncComplete, status)
@@ -183,9 +183,8 @@ Public Class FileSyncTests
         Write(Path.Combine(Pics, "p.txt"), "p", -5)
         Write(Path.Combine(music, "m.txt"), "m", -5)
         Write(Path.Combine(videos, "v.txt"), "v", -5)
-        Using form As New FTMainForm
-            form.Show()
-            Application.DoEvents()
+        Dim form As FTMainForm = StartProgram()
+        Try
             ' The drive is chosen from the drive menu, as the user does
             form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = Drive.Root).PerformClick()
             For i As Integer = 0 To 6
@@ -206,7 +205,9 @@ Public Class FileSyncTests
             SyncNow(form)
             Assert.Empty(form.OwnedForms)
             Assert.False(File.Exists(Path.Combine(PathOnDrive("[MyMusic]"), "m.txt")))
-        End Using
+        Finally
+            ShutDown(form)
+        End Try
     End Sub
 
     Private Shared Sub SyncNow(ByVal form As FTMainForm)

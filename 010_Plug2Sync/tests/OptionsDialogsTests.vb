@@ -37,7 +37,7 @@ Public Class OptionsDialogsTests
         Dim done As New ManualResetEvent(False)
         Dim sync As New FTMainSync
         AddHandler sync.SyncComplete, Sub(s, en, d) done.Set()
-        sync.Synchronize(ActiveDrive.DriveLetter, ActiveDrive.DrivePlug2SyncID, folders, outlook, New FTCustomFolders("", "", "", "", "", ""), False)
+        StartSync(sync, ActiveDrive.DriveLetter, ActiveDrive.DrivePlug2SyncID, folders, outlook, New FTCustomFolders("", "", "", "", "", ""), False)
         Dim until As Date = Now.AddSeconds(60)
         While Not done.WaitOne(20) AndAlso Now < until
             Application.DoEvents()

@@ -32,7 +32,7 @@ Public Class OutlookSyncTests
                                           status = s
                                           done.Set()
                                       End Sub
-        sync.Synchronize(Drive.Root, Drive.Drive.DrivePlug2SyncID, New JaldaRel.FileSyncCommon.FTRootFolder() {}, True, Nothing, trial)
+        StartSync(sync, Drive.Root, Drive.Drive.DrivePlug2SyncID, New JaldaRel.FileSyncCommon.FTRootFolder() {}, True, Nothing, trial)
         Assert.True(done.WaitOne(60000), "The sync did not end.")
         Return status
     End Function

@@ -8,34 +8,33 @@ Public Class StartTests
 
     Private Shared ReadOnly TrialRecord As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "JaldaRel.Licensing", "Plug2Sync.trial")
 
-    Private Shared Function StartProgram() As FTMainForm
-        Dim form As New FTMainForm
-        form.Show()
-        Application.DoEvents()
-        Return form
-    End Function
-
     <Fact>
     Public Sub TheMainWindowOpensWithItsSevenRowsAndTextsInTheTrial()
         File.Delete(TrialRecord)
-        Using form As FTMainForm = StartProgram()
+        Dim form As FTMainForm = StartProgram()
+        Try
             Assert.Equal(7, form.AllFolders.Items.Count)
             Assert.Equal("Plug2Sync", form.Text)
             Assert.Equal(FTMainForm.FTActivationState.Trial, form.GetActivationState())
             Assert.True(form.ActivateToolStripMenuItem.Enabled)
-        End Using
+        Finally
+            ShutDown(form)
+        End Try
     End Sub
 
     <Fact>
     Public Sub TheTrialEndsFourteenDaysAfterTheFirstStart()
         File.Delete(TrialRecord)
-        Using form As FTMainForm = StartProgram()
+        Dim form As FTMainForm = StartProgram()
+        Try
             File.WriteAllText(TrialRecord, Date.Today.AddDays(-13).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
             Assert.Equal(FTMainForm.FTActivationState.Trial, form.GetActivationState())
             File.WriteAllText(TrialRecord, Date.Today.AddDays(-14).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
             Assert.Equal(FTMainForm.FTActivationState.Expired, form.GetActivationState())
-        End Using
-        File.Delete(TrialRecord)
+        Finally
+            File.Delete(TrialRecord)
+            ShutDown(form)
+        End Try
     End Sub
 
     <Fact>

@@ -36,7 +36,8 @@ Public NotInheritable Class TestDrive
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If ActiveDrive Is Drive Then ActiveDrive = Nothing
-        Process.Start("umount", Root).WaitForExit()
+        ' A store or watcher still open on the drive keeps it busy: detach it all the same
+        Process.Start("umount", "-l " & Root).WaitForExit()
         Directory.Delete(Folder, True)
     End Sub
 

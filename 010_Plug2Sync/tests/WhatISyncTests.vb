@@ -13,18 +13,26 @@ Public Class WhatISyncTests
 
     Private ReadOnly Profile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Outlook-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Drive As TestDrive
-    Private ReadOnly Main As FTMainForm
+    Private MainForm As FTMainForm
+
+    ''' <summary>The main window, started on the test's own thread (a window belongs to the thread that made it).</summary>
+    Private ReadOnly Property Main As FTMainForm
+        Get
+            If MainForm Is Nothing Then
+                MainForm = StartProgram()
+                ActiveDrive = Drive.Drive
+            End If
+            Return MainForm
+        End Get
+    End Property
 
     Public Sub New()
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Profile)
-        Main = New FTMainForm
-        Main.Show()
-        Application.DoEvents()
         Drive = New TestDrive
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Main.Dispose()
+        If MainForm IsNot Nothing Then ShutDown(MainForm)
         Drive.Dispose()
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Nothing)
         If Directory.Exists(Profile) Then Directory.Delete(Profile, True)
@@ -47,6 +55,7 @@ Public Class WhatISyncTests
                                    End Try
                                End Sub
         timer.Start()
+        Main.AllFolders.Refresh()
         Dim link As Control = Main.AllFolders.Controls("link1_" & CInt(row))
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {EventArgs.Empty})
         timer.Dispose()
@@ -96,7 +105,7 @@ Public Class WhatISyncTests
         Dim custom As New FTCustomFolders("not_set", SettingsFormCustomFolders.Default.MyDocsPath, SettingsFormCustomFolders.Default.MyMusicPath, SettingsFormCustomFolders.Default.MyPicsPath, SettingsFormCustomFolders.Default.MyVideosPath, SettingsFormCustomFolders.Default.MyOtherFoldersPath)
         Dim sync As New FTMainSync, done As Boolean
         AddHandler sync.SyncComplete, Sub(s, i, d) done = True
-        sync.Synchronize(Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
+        StartSync(sync, Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
         Dim until As Date = Date.Now.AddSeconds(60)
         While Not done AndAlso Date.Now < until
             Application.DoEvents()
@@ -145,24 +154,18 @@ Public Class WhatISyncTests
     Public Sub TheFolderDialogDoesNotAnswerOKWhenThePCDatabaseCannotTakeTheDrive()
         Dim pictures As String = FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures)
         Directory.CreateDirectory(pictures)
-        PCDatabase("ALTER TABLE tblDevices RENAME TO tblDevicesAway")
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked = True
+        ' An empty database stands for a PC database that cannot take the drive (no tblDevices)
+        Dim pcDatabase As System.Data.SQLite.SQLiteConnection = JaldaRel.Helpers.FTDbHelper.SQLConnection
+        JaldaRel.Helpers.FTDbHelper.SQLConnection = New System.Data.SQLite.SQLiteConnection("Data Source=:memory:")
         Try
-            Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked = True
             ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_pics, AddressOf PressOK)
             Assert.True(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked)
             Assert.Empty(DriveRows("SELECT FolderPath FROM tblIgnoredFileFolders"))
         Finally
-            PCDatabase("ALTER TABLE tblDevicesAway RENAME TO tblDevices")
+            JaldaRel.Helpers.FTDbHelper.SQLConnection.Dispose()
+            JaldaRel.Helpers.FTDbHelper.SQLConnection = pcDatabase
         End Try
-    End Sub
-
-    Private Shared Sub PCDatabase(ByVal sql As String)
-        Dim c = JaldaRel.Helpers.FTDbHelper.SQLConnection
-        If c.State <> ConnectionState.Open Then c.Open()
-        Using cmd = c.CreateCommand()
-            cmd.CommandText = sql
-            cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     Private Function DriveStore() As RDOStore
