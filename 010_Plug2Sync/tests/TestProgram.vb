@@ -20,7 +20,24 @@ Public Module TestProgram
     ''' <summary>Ends it as File › Exit does: closing stops the agents and the drive monitor's events, saves and closes the database.</summary>
     Public Sub ShutDown(ByVal form As FTMainForm)
         GetType(Form).GetMethod("OnFormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, New Object() {New FormClosingEventArgs(CloseReason.ApplicationExitCall, False)})
+        ' A run that was going on ends before the next test starts the program again; the process ends the drive monitor at exit.
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        While (form.IsBusy OrElse form.ImmediateFileSyncAgent.IsWorking) AndAlso clock.ElapsedMilliseconds < 30000
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        CType(GetType(FTMainForm).GetProperty("DriveWatcher", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), IDisposable)?.Dispose()
         form.Dispose()
+    End Sub
+
+    ''' <summary>Waits until the main window has taken in a drive that was just mounted (it is in the drive menu).</summary>
+    Public Sub WaitForDrive(ByVal form As FTMainForm, ByVal drive As TestDrive)
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        While clock.ElapsedMilliseconds < 10000 AndAlso Not form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Any(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = drive.Root)
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Application.DoEvents()
     End Sub
 
     ''' <summary>Starts a sync as the main window does; its end is reported on a pool thread, whatever window the thread had.</summary>

@@ -12,28 +12,37 @@ Public Class WhatISyncTests
     Implements IDisposable
 
     Private ReadOnly Profile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Outlook-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Drive As TestDrive
     Private MainForm As FTMainForm
+    Private TestDriveValue As TestDrive
 
-    ''' <summary>The main window, started on the test's own thread (a window belongs to the thread that made it).</summary>
+    ''' <summary>The main window, started on the test's own thread (a window belongs to the thread that made it), then the drive.</summary>
     Private ReadOnly Property Main As FTMainForm
         Get
             If MainForm Is Nothing Then
                 MainForm = StartProgram()
-                ActiveDrive = Drive.Drive
+                TestDriveValue = New TestDrive
+                WaitForDrive(MainForm, TestDriveValue)
+                ActiveDrive = TestDriveValue.Drive
             End If
             Return MainForm
         End Get
     End Property
 
+    Private ReadOnly Property Drive As TestDrive
+        Get
+            Return If(Main IsNot Nothing, TestDriveValue, Nothing)
+        End Get
+    End Property
+
     Public Sub New()
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Profile)
-        Drive = New TestDrive
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If MainForm IsNot Nothing Then ShutDown(MainForm)
-        Drive.Dispose()
+        If MainForm IsNot Nothing Then
+            ShutDown(MainForm)
+            TestDriveValue.Dispose()
+        End If
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Nothing)
         If Directory.Exists(Profile) Then Directory.Delete(Profile, True)
     End Sub
@@ -55,9 +64,8 @@ Public Class WhatISyncTests
                                    End Try
                                End Sub
         timer.Start()
-        Main.AllFolders.Refresh()
-        Dim link As Control = Main.AllFolders.Controls("link1_" & CInt(row))
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {EventArgs.Empty})
+        ' What the row's link raises (FTListView.WhatISyncClicked); the link itself exists only once the list is painted
+        GetType(FTMainForm).GetMethod("AllFolders_LinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, {row})
         timer.Dispose()
         Assert.True(shown, "The dialog was not shown.")
         If failure IsNot Nothing Then Throw New Exception("In the dialog: " & failure.Message, failure)
@@ -121,12 +129,12 @@ Public Class WhatISyncTests
         Directory.CreateDirectory(Path.Combine(pictures, "Private"))
         File.WriteAllText(Path.Combine(pictures, "Trip", "beach.jpg"), "sea")
         File.WriteAllText(Path.Combine(pictures, "Private", "me.jpg"), "me")
+        Main.AllFolders.Items(0).Checked = False
+        Main.AllFolders.Items(1).Checked = False
         Dim filters As SettingsFileFilters = SettingsFileFilters.Default
         filters.MyPicsSkipLargeFiles = True
         filters.Save()
         Try
-            Main.AllFolders.Items(0).Checked = False
-            Main.AllFolders.Items(1).Checked = False
             ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_pics,
                 Sub(dialog)
                     Assert.Equal(pictures, Tree(dialog).Nodes(0).ToolTipText)
