@@ -12,20 +12,37 @@ Public Class WhatISyncTests
     Implements IDisposable
 
     Private ReadOnly Profile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Outlook-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Drive As TestDrive
-    Private ReadOnly Main As FTMainForm
+    Private MainForm As FTMainForm
+    Private TestDriveValue As TestDrive
+
+    ''' <summary>The main window, started on the test's own thread (a window belongs to the thread that made it), then the drive.</summary>
+    Private ReadOnly Property Main As FTMainForm
+        Get
+            If MainForm Is Nothing Then
+                MainForm = StartProgram()
+                TestDriveValue = New TestDrive
+                WaitForDrive(MainForm, TestDriveValue)
+                ActiveDrive = TestDriveValue.Drive
+            End If
+            Return MainForm
+        End Get
+    End Property
+
+    Private ReadOnly Property Drive As TestDrive
+        Get
+            Return If(Main IsNot Nothing, TestDriveValue, Nothing)
+        End Get
+    End Property
 
     Public Sub New()
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Profile)
-        Main = New FTMainForm
-        Main.Show()
-        Application.DoEvents()
-        Drive = New TestDrive
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Main.Dispose()
-        Drive.Dispose()
+        If MainForm IsNot Nothing Then
+            ShutDown(MainForm)
+            TestDriveValue.Dispose()
+        End If
         Environment.SetEnvironmentVariable("PLUG2SYNC_OUTLOOK_PROFILE", Nothing)
         If Directory.Exists(Profile) Then Directory.Delete(Profile, True)
     End Sub
@@ -47,8 +64,8 @@ Public Class WhatISyncTests
                                    End Try
                                End Sub
         timer.Start()
-        Dim link As Control = Main.AllFolders.Controls("link1_" & CInt(row))
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {EventArgs.Empty})
+        ' What the row's link raises (FTListView.WhatISyncClicked); the link itself exists only once the list is painted
+        GetType(FTMainForm).GetMethod("AllFolders_LinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, {row})
         timer.Dispose()
         Assert.True(shown, "The dialog was not shown.")
         If failure IsNot Nothing Then Throw New Exception("In the dialog: " & failure.Message, failure)
@@ -96,7 +113,7 @@ Public Class WhatISyncTests
         Dim custom As New FTCustomFolders("not_set", SettingsFormCustomFolders.Default.MyDocsPath, SettingsFormCustomFolders.Default.MyMusicPath, SettingsFormCustomFolders.Default.MyPicsPath, SettingsFormCustomFolders.Default.MyVideosPath, SettingsFormCustomFolders.Default.MyOtherFoldersPath)
         Dim sync As New FTMainSync, done As Boolean
         AddHandler sync.SyncComplete, Sub(s, i, d) done = True
-        sync.Synchronize(Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
+        StartSync(sync, Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
         Dim until As Date = Date.Now.AddSeconds(60)
         While Not done AndAlso Date.Now < until
             Application.DoEvents()
@@ -112,12 +129,12 @@ Public Class WhatISyncTests
         Directory.CreateDirectory(Path.Combine(pictures, "Private"))
         File.WriteAllText(Path.Combine(pictures, "Trip", "beach.jpg"), "sea")
         File.WriteAllText(Path.Combine(pictures, "Private", "me.jpg"), "me")
+        Main.AllFolders.Items(0).Checked = False
+        Main.AllFolders.Items(1).Checked = False
         Dim filters As SettingsFileFilters = SettingsFileFilters.Default
         filters.MyPicsSkipLargeFiles = True
         filters.Save()
         Try
-            Main.AllFolders.Items(0).Checked = False
-            Main.AllFolders.Items(1).Checked = False
             ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_pics,
                 Sub(dialog)
                     Assert.Equal(pictures, Tree(dialog).Nodes(0).ToolTipText)
@@ -145,24 +162,18 @@ Public Class WhatISyncTests
     Public Sub TheFolderDialogDoesNotAnswerOKWhenThePCDatabaseCannotTakeTheDrive()
         Dim pictures As String = FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures)
         Directory.CreateDirectory(pictures)
-        PCDatabase("ALTER TABLE tblDevices RENAME TO tblDevicesAway")
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked = True
+        ' An empty database stands for a PC database that cannot take the drive (no tblDevices)
+        Dim pcDatabase As System.Data.SQLite.SQLiteConnection = JaldaRel.Helpers.FTDbHelper.SQLConnection
+        JaldaRel.Helpers.FTDbHelper.SQLConnection = New System.Data.SQLite.SQLiteConnection("Data Source=:memory:")
         Try
-            Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked = True
             ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_pics, AddressOf PressOK)
             Assert.True(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked)
             Assert.Empty(DriveRows("SELECT FolderPath FROM tblIgnoredFileFolders"))
         Finally
-            PCDatabase("ALTER TABLE tblDevicesAway RENAME TO tblDevices")
+            JaldaRel.Helpers.FTDbHelper.SQLConnection.Dispose()
+            JaldaRel.Helpers.FTDbHelper.SQLConnection = pcDatabase
         End Try
-    End Sub
-
-    Private Shared Sub PCDatabase(ByVal sql As String)
-        Dim c = JaldaRel.Helpers.FTDbHelper.SQLConnection
-        If c.State <> ConnectionState.Open Then c.Open()
-        Using cmd = c.CreateCommand()
-            cmd.CommandText = sql
-            cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     Private Function DriveStore() As RDOStore
