@@ -29,15 +29,12 @@ Public Class InstantSyncTests
     ''' </summary>
     Private Function StartInstant(ByVal drive As TestDrive, ByVal row As Integer) As FTMainForm
         SettingsFormSettings.Default.UpdateInstantly = True
-        Dim form As New FTMainForm
-        form.Show()
-        Application.DoEvents()
-        ' The window's load picks a drive of its own
-        ActiveDrive = drive.Drive
+        Dim form As FTMainForm = StartProgram()
+        ' The drive is chosen from the drive menu, as the user does
+        form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = drive.Root).PerformClick()
         For i As Integer = 0 To form.AllFolders.Items.Count - 1
             form.AllFolders.Items(i).Checked = (i = row)
         Next
-        form.SetDeviceMode(FTDeviceMode.device_connected)
         form.btn_sync.PerformClick()
         ' IsEstablished closes the shared connection, so it is asked only once the sync has ended
         Assert.True(WaitFor(Function() Not form.IsBusy) AndAlso form.IsEstablished(drive.Drive.DrivePlug2SyncID), "The first full sync did not end.")
@@ -45,16 +42,6 @@ Public Class InstantSyncTests
         AddHandler form.ImmediateOutlookSyncAgent.OnLastSyncTimeUpdate, Sub(t As Date) LastSyncTimes.Add(t)
         Return form
     End Function
-
-    ''' <summary>
-    ''' Turns the agents off and lets a run going on end, with the window's handlers, before the window goes.
-    ''' </summary>
-    Private Shared Sub StopInstant(ByVal form As FTMainForm)
-        form.ImmediateOutlookSyncAgent.Disable()
-        form.ImmediateFileSyncAgent.Disable()
-        WaitFor(Function() Not form.ImmediateFileSyncAgent.IsWorking AndAlso Not form.ImmediateOutlookSyncAgent.IsWorking)
-        form.Dispose()
-    End Sub
 
     Private Function LastSyncRaisedSince(ByVal time As Date) As Boolean
         Return LastSyncTimes.Exists(Function(t) t >= time)
@@ -92,7 +79,7 @@ Public Class InstantSyncTests
                 File.WriteAllText(onDrive, "changed on the drive")
                 Assert.True(WaitFor(Function() File.ReadAllText(onPc) = "changed on the drive" AndAlso LastSyncRaisedSince(changed)), "The change did not come back.")
             Finally
-                StopInstant(form)
+                ShutDown(form)
             End Try
         End Using
     End Sub
@@ -120,7 +107,7 @@ Public Class InstantSyncTests
             Finally
                 drivePst.Logoff()
                 profile.Logoff()
-                StopInstant(form)
+                ShutDown(form)
             End Try
         End Using
     End Sub
