@@ -14,6 +14,7 @@ Public Class ScheduleAndTrayTests
     ''' <summary>Starts the main form and makes the test drive its active drive, as a click in the drive menu does.</summary>
     Private Shared Function StartOn(ByVal drive As TestDrive) As FTMainForm
         Dim form As FTMainForm = StartProgram()
+        WaitForDrive(form, drive)
         Run(form, "OnDriveSelected", New ToolStripMenuItem With {.Tag = drive.Drive}, EventArgs.Empty)
         Return form
     End Function
