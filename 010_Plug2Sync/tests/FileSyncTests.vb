@@ -41,19 +41,8 @@ Public Class FileSyncTests
         With SettingsFormCustomFolders.Default
             folders = New FTCustomFolders("not_set", .MyDocsPath, .MyMusicPath, .MyPicsPath, .MyVideosPath, .MyOtherFoldersPath)
         End With
-        Dim status As FTMainSync.FTSyncStatus = FTMainSync.FTSyncStatus.SyncFailed
         Dim deleted As Boolean
-        Using done As New ManualResetEvent(False)
-            Dim main As New FTMainSync
-            AddHandler main.SyncComplete, Sub(s, immediate, filesDeleted)
-                                              status = s
-                                              deleted = filesDeleted
-                                              done.Set()
-                                          End Sub
-            StartSync(main, Drive.Root, Drive.Drive.DrivePlug2SyncID, rows.Select(Function(t) New FTRootFolder(t, ticked.Contains(t))).ToArray(), False, folders, True)
-            Assert.True(done.WaitOne(60000), "The sync did not end.")
-        End Using
-        Assert.Equal(FTMainSync.FTSyncStatus.SyncComplete, status)
+        Assert.Equal(FTMainSync.FTSyncStatus.SyncComplete, RunSync(Drive.Root, Drive.Drive.DrivePlug2SyncID, rows.Select(Function(t) New FTRootFolder(t, ticked.Contains(t))).ToArray(), False, folders, True, deleted))
         Return deleted
     End Function
 

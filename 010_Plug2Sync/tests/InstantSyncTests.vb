@@ -30,6 +30,7 @@ Public Class InstantSyncTests
     Private Function StartInstant(ByVal drive As TestDrive, ByVal row As Integer) As FTMainForm
         SettingsFormSettings.Default.UpdateInstantly = True
         Dim form As FTMainForm = StartProgram()
+        WaitForDrive(form, drive)
         ' The drive is chosen from the drive menu, as the user does
         form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = drive.Root).PerformClick()
         For i As Integer = 0 To form.AllFolders.Items.Count - 1

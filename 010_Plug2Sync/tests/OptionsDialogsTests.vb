@@ -34,15 +34,7 @@ Public Class OptionsDialogsTests
 
     ''' <summary>Runs the program's full sync of the given root folders on the active drive and waits for it.</summary>
     Private Shared Sub Sync(ByVal folders() As FTRootFolder, ByVal outlook As Boolean)
-        Dim done As New ManualResetEvent(False)
-        Dim sync As New FTMainSync
-        AddHandler sync.SyncComplete, Sub(s, en, d) done.Set()
-        StartSync(sync, ActiveDrive.DriveLetter, ActiveDrive.DrivePlug2SyncID, folders, outlook, New FTCustomFolders("", "", "", "", "", ""), False)
-        Dim until As Date = Now.AddSeconds(60)
-        While Not done.WaitOne(20) AndAlso Now < until
-            Application.DoEvents()
-        End While
-        Assert.True(done.WaitOne(0), "the sync did not end")
+        RunSync(ActiveDrive.DriveLetter, ActiveDrive.DrivePlug2SyncID, folders, outlook, New FTCustomFolders("", "", "", "", "", ""), False)
     End Sub
 
     <Fact>

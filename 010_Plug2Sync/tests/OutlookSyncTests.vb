@@ -27,14 +27,7 @@ Public Class OutlookSyncTests
 
     ''' <summary>Runs the sync as StartSynchronization does (Outlook row only) and waits for SyncComplete.</summary>
     Private Function RunSync(Optional ByVal trial As Boolean = False) As FTMainSync.FTSyncStatus
-        Dim sync As New FTMainSync, done As New ManualResetEvent(False), status As FTMainSync.FTSyncStatus
-        AddHandler sync.SyncComplete, Sub(s, i, d)
-                                          status = s
-                                          done.Set()
-                                      End Sub
-        StartSync(sync, Drive.Root, Drive.Drive.DrivePlug2SyncID, New JaldaRel.FileSyncCommon.FTRootFolder() {}, True, Nothing, trial)
-        Assert.True(done.WaitOne(60000), "The sync did not end.")
-        Return status
+        Return TestProgram.RunSync(Drive.Root, Drive.Drive.DrivePlug2SyncID, New JaldaRel.FileSyncCommon.FTRootFolder() {}, True, Nothing, trial)
     End Function
 
     Private Function DriveStore(Optional ByVal name As String = "Outlook.pst") As RDOStore

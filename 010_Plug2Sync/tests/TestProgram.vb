@@ -40,10 +40,28 @@ Public Module TestProgram
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Starts a sync as the main window does; its end is reported on a pool thread, whatever window the thread had.</summary>
-    Public Sub StartSync(ByVal sync As FTMainSync, ByVal drive As String, ByVal driveID As String, ByVal folders() As JaldaRel.FileSyncCommon.FTRootFolder, ByVal outlook As Boolean, ByVal custom As JaldaRel.FileSyncCommon.FTCustomFolders, ByVal trial As Boolean)
-        SynchronizationContext.SetSynchronizationContext(Nothing)
-        sync.Synchronize(drive, driveID, folders, outlook, custom, trial)
-    End Sub
+    ''' <summary>
+    ''' Runs a full sync as the main window starts it and waits for its end, pumping the windows' messages
+    ''' meanwhile; its end is reported on a pool thread, whatever window the thread had. Returns its status.
+    ''' </summary>
+    Public Function RunSync(ByVal drive As String, ByVal driveID As String, ByVal folders() As JaldaRel.FileSyncCommon.FTRootFolder, ByVal outlook As Boolean, ByVal custom As JaldaRel.FileSyncCommon.FTCustomFolders, ByVal trial As Boolean, Optional ByRef filesDeleted As Boolean = False) As FTMainSync.FTSyncStatus
+        Dim sync As New FTMainSync, status As FTMainSync.FTSyncStatus = FTMainSync.FTSyncStatus.SyncFailed, deleted As Boolean
+        Using done As New ManualResetEvent(False)
+            AddHandler sync.SyncComplete, Sub(s, immediate, d)
+                                              status = s
+                                              deleted = d
+                                              done.Set()
+                                          End Sub
+            SynchronizationContext.SetSynchronizationContext(Nothing)
+            sync.Synchronize(drive, driveID, folders, outlook, custom, trial)
+            Dim clock As Stopwatch = Stopwatch.StartNew()
+            While Not done.WaitOne(20) AndAlso clock.ElapsedMilliseconds < 60000
+                Application.DoEvents()
+            End While
+            Assert.True(done.WaitOne(0), "The sync did not end.")
+        End Using
+        filesDeleted = deleted
+        Return status
+    End Function
 
 End Module

@@ -111,15 +111,7 @@ Public Class WhatISyncTests
         Dim types As FTFileSyncFolders.FTSpecialFolders() = {FTFileSyncFolders.FTSpecialFolders.MyDocuments, FTFileSyncFolders.FTSpecialFolders.Favorites, FTFileSyncFolders.FTSpecialFolders.MyPictures, FTFileSyncFolders.FTSpecialFolders.MyMusic, FTFileSyncFolders.FTSpecialFolders.MyVideos, FTFileSyncFolders.FTSpecialFolders.Other}
         Dim folders As FTRootFolder() = rows.Select(Function(r, i) New FTRootFolder(types(i), Main.AllFolders.Items(CInt(r)).Checked)).ToArray()
         Dim custom As New FTCustomFolders("not_set", SettingsFormCustomFolders.Default.MyDocsPath, SettingsFormCustomFolders.Default.MyMusicPath, SettingsFormCustomFolders.Default.MyPicsPath, SettingsFormCustomFolders.Default.MyVideosPath, SettingsFormCustomFolders.Default.MyOtherFoldersPath)
-        Dim sync As New FTMainSync, done As Boolean
-        AddHandler sync.SyncComplete, Sub(s, i, d) done = True
-        StartSync(sync, Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
-        Dim until As Date = Date.Now.AddSeconds(60)
-        While Not done AndAlso Date.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Assert.True(done, "The sync did not end.")
+        RunSync(Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
     End Sub
 
     <Fact>
