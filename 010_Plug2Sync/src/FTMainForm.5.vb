@@ -775,6 +775,7 @@ Partial Public Class FTMainForm
                     deviceName = res.GetString(1)
                     deviceLetter = res.GetString(2)
                 End If
+                res.Close()
             End If
 
         Catch ex As Exception

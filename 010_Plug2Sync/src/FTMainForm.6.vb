@@ -64,6 +64,7 @@ Partial Public Class FTMainForm
                     ' LastSyncTime is stored as a Windows file time, a Long of 100-ns ticks since
                     ' 1601 UTC. FromFileTime converts it to local time.
                     LastSyncTime = DateTime.FromFileTime(SyncTime)
+                    reader.Close()
                 Else
                     reader.Close()
                     ReadCmd = SQLConnection.CreateCommand()

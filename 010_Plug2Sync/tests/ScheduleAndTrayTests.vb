@@ -59,64 +59,82 @@ Public Class ScheduleAndTrayTests
 
     <Fact>
     Public Sub TheTimerStartsADailyWeeklyOrMonthlySyncAtItsMinuteAndNotOffIt()
-        Using drive As New TestDrive, form As FTMainForm = StartOn(drive)
-            Run(form, "UpdatePSTSQLInfo", drive.Drive.DrivePlug2SyncID, drive.Root, "test")
-            Assert.True(form.IsEstablished(drive.Drive.DrivePlug2SyncID))
-            For Each kind As String In {"daily", "weekly", "monthly"}
-                ' The last sync lies a week back, so the weekly rule's days have passed.
-                GetType(FTMainForm).GetField("LastSyncTime", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, Now.AddDays(-7))
-                SetSchedule(kind, Now.AddHours(2))
-                Run(form, "TimerAutoSync_Tick", Nothing, EventArgs.Empty)
-                Assert.False(form.IsBusy, kind & " off its time")
-                If Now.Second >= 58 Then Threading.Thread.Sleep(2500)
-                SetSchedule(kind, Now)
-                Run(form, "TimerAutoSync_Tick", Nothing, EventArgs.Empty)
-                Assert.True(form.IsBusy, kind & " at its time")
-                Dim until As Date = Now.AddSeconds(30)
-                While form.IsBusy AndAlso Now < until
-                    Application.DoEvents()
-                End While
-                Assert.False(form.IsBusy, kind & " sync did not end")
-            Next
+        Using drive As New TestDrive
+            ' The drive's schedule is set before the program starts, so no instant run meets the test's own calls.
+            SetSchedule("daily", Now.AddHours(2))
+            Dim form As FTMainForm = StartOn(drive)
+            Try
+                Run(form, "UpdatePSTSQLInfo", drive.Drive.DrivePlug2SyncID, drive.Root, "test")
+                Assert.True(form.IsEstablished(drive.Drive.DrivePlug2SyncID))
+                For Each kind As String In {"daily", "weekly", "monthly"}
+                    ' The last sync lies a week back, so the weekly rule's days have passed.
+                    GetType(FTMainForm).GetField("LastSyncTime", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, Now.AddDays(-7))
+                    SetSchedule(kind, Now.AddHours(2))
+                    Run(form, "TimerAutoSync_Tick", Nothing, EventArgs.Empty)
+                    Assert.False(form.IsBusy, kind & " off its time")
+                    If Now.Second >= 58 Then Threading.Thread.Sleep(2500)
+                    SetSchedule(kind, Now)
+                    Run(form, "TimerAutoSync_Tick", Nothing, EventArgs.Empty)
+                    Assert.True(form.IsBusy, kind & " at its time")
+                    Dim until As Date = Now.AddSeconds(30)
+                    While form.IsBusy AndAlso Now < until
+                        Application.DoEvents()
+                    End While
+                    Assert.False(form.IsBusy, kind & " sync did not end")
+                Next
+            Finally
+                ShutDown(form)
+            End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub TheTrayAndActionsItemsFollowTheDeviceMode()
-        Using drive As New TestDrive, form As FTMainForm = StartOn(drive)
-            ' Mode, then Sync now, Stop sync and Safely Remove (a loop image counts as a USB drive).
-            For Each row As Object() In {New Object() {FTDeviceMode.device_connected, True, False, True},
-                                         New Object() {FTDeviceMode.device_synchronizing, False, True, False},
-                                         New Object() {FTDeviceMode.device_disconnected, False, False, False},
-                                         New Object() {FTDeviceMode.device_connected_not_ready, False, False, False}}
-                form.SetDeviceMode(CType(row(0), FTDeviceMode))
-                Run(form, "ListDrives")
-                Run(form, "TrayMenuStrip_Opening", form.TrayMenuStrip, New CancelEventArgs)
-                Run(form, "ActionsToolStripMenuItem_DropDownOpening", form, EventArgs.Empty)
-                Dim expected As Boolean() = {CBool(row(1)), CBool(row(2)), CBool(row(1)), CBool(row(2)), CBool(row(3)), CBool(row(3))}
-                Assert.Equal(expected, {form.SyncNowToolStripMenuItem.Enabled, form.StopSyncToolStripMenuItem.Enabled,
-                                        form.SyncToolStripMenuItem.Enabled, form.StopSyncToolStripMenuItem1.Enabled,
-                                        form.MenuSafeRemove.Enabled, form.btn_netbook.ContextMenuStrip.Items(0).Enabled})
-            Next
+        Using drive As New TestDrive
+            Dim form As FTMainForm = StartOn(drive)
+            Try
+                ' Mode, then Sync now, Stop sync and Safely Remove (a loop image counts as a USB drive).
+                For Each row As Object() In {New Object() {FTDeviceMode.device_connected, True, False, True},
+                                             New Object() {FTDeviceMode.device_synchronizing, False, True, False},
+                                             New Object() {FTDeviceMode.device_disconnected, False, False, False},
+                                             New Object() {FTDeviceMode.device_connected_not_ready, False, False, False}}
+                    form.SetDeviceMode(CType(row(0), FTDeviceMode))
+                    Run(form, "ListDrives")
+                    Run(form, "TrayMenuStrip_Opening", form.TrayMenuStrip, New CancelEventArgs)
+                    Run(form, "ActionsToolStripMenuItem_DropDownOpening", form, EventArgs.Empty)
+                    Dim expected As Boolean() = {CBool(row(1)), CBool(row(2)), CBool(row(1)), CBool(row(2)), CBool(row(3)), CBool(row(3))}
+                    Assert.Equal(expected, {form.SyncNowToolStripMenuItem.Enabled, form.StopSyncToolStripMenuItem.Enabled,
+                                            form.SyncToolStripMenuItem.Enabled, form.StopSyncToolStripMenuItem1.Enabled,
+                                            form.MenuSafeRemove.Enabled, form.btn_netbook.ContextMenuStrip.Items(0).Enabled})
+                Next
+            Finally
+                ShutDown(form)
+            End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub ALeftClickOnTheTrayIconOpensTheTrayMenu()
-        Using form As New FTMainForm
-            form.Show()
-            Application.DoEvents()
+        Dim form As FTMainForm = StartProgram()
+        Try
             Run(form, "PopupMenuTimer_Tick", form.PopupMenuTimer, EventArgs.Empty)
             Assert.True(form.TrayMenuStrip.Visible)
             form.TrayMenuStrip.Close()
-        End Using
+        Finally
+            ShutDown(form)
+        End Try
     End Sub
 
     <Fact>
     Public Sub SafelyRemoveUnmountsTheActiveDrive()
-        Using drive As New TestDrive, form As FTMainForm = StartOn(drive)
-            Run(form, "MenuSafeRemove_Click", form.MenuSafeRemove, EventArgs.Empty)
-            Assert.DoesNotContain(File.ReadAllLines("/proc/mounts"), Function(line) line.Split(" "c)(1) = drive.Root)
+        Using drive As New TestDrive
+            Dim form As FTMainForm = StartOn(drive)
+            Try
+                Run(form, "MenuSafeRemove_Click", form.MenuSafeRemove, EventArgs.Empty)
+                Assert.DoesNotContain(File.ReadAllLines("/proc/mounts"), Function(line) line.Split(" "c)(1) = drive.Root)
+            Finally
+                ShutDown(form)
+            End Try
         End Using
     End Sub
 
