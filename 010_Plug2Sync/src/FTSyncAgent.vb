@@ -37,13 +37,6 @@ Namespace Global.JaldaRel.Synchronization
         ' The thread that enabled the agent (the form's) starts the runs
         Private EnablingContext As SynchronizationContext
 
-        ' The filters that the form sets; the sync reads the same settings through GetFilterSettings.
-        Private AppointmentsFilter As FTAppointmentsFilter
-        Private ContactsFilter As FTContactsFilter
-        Private JournalFilter As FTJournalFilter
-        Private MailsFilter As FTMailsFilter
-        Private TasksFilter As FTTasksFilter
-
         Private _Enabled As Boolean
         Public ReadOnly Property Enabled() As Boolean
             Get
@@ -57,12 +50,11 @@ Namespace Global.JaldaRel.Synchronization
             End Get
         End Property
 
+        ''' <summary>
+        ''' The form hands the filters over; nothing is kept, since each run reads the same filter settings
+        ''' itself (FTOutlookFoldersSync, through GetFilterSettings).
+        ''' </summary>
         Public Sub SetFilters(ByVal appointments As FTAppointmentsFilter, ByVal contacts As FTContactsFilter, ByVal journal As FTJournalFilter, ByVal mails As FTMailsFilter, ByVal tasks As FTTasksFilter)
-            AppointmentsFilter = appointments
-            ContactsFilter = contacts
-            JournalFilter = journal
-            MailsFilter = mails
-            TasksFilter = tasks
         End Sub
 
         ''' <summary>
