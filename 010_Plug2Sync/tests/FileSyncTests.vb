@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-Imports System.Threading
 Imports JaldaRel.FileSyncCommon
 Imports JaldaRel.FileSynchronization
 Imports FT = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders
@@ -175,7 +173,7 @@ Public Class FileSyncTests
         Dim form As FTMainForm = StartProgram()
         Try
             ' The drive is chosen from the drive menu, as the user does
-            form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = Drive.Root).PerformClick()
+            DriveMenuItem(form, Drive.Root).PerformClick()
             For i As Integer = 0 To 6
                 form.AllFolders.Items(i).Checked = (i = FTSyncDataType.sync_data_pics OrElse i = FTSyncDataType.sync_data_music)
             Next
@@ -201,11 +199,7 @@ Public Class FileSyncTests
 
     Private Shared Sub SyncNow(ByVal form As FTMainForm)
         form.btn_sync.PerformClick()
-        Dim clock As Stopwatch = Stopwatch.StartNew()
-        Do While form.IsBusy AndAlso clock.ElapsedMilliseconds < 60000
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
+        PumpUntil(Function() Not form.IsBusy, 60000)
         Application.DoEvents()
     End Sub
 

@@ -1,4 +1,3 @@
-Imports System.Threading
 Imports JaldaRel.FileSyncCommon
 Imports Redemption
 
@@ -11,19 +10,6 @@ Public Class InstantSyncTests
     Private LastSyncTimes As New List(Of Date)
 
     ''' <summary>
-    ''' Pumps the window's messages until the condition holds or a minute has passed.
-    ''' </summary>
-    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(60)
-        While Now < until
-            Application.DoEvents()
-            If condition() Then Return True
-            Thread.Sleep(100)
-        End While
-        Return False
-    End Function
-
-    ''' <summary>
     ''' The main window on the test drive with only the given rows ticked and instant mode on in the
     ''' options, after the Sync Now that makes the partnership.
     ''' </summary>
@@ -32,13 +18,13 @@ Public Class InstantSyncTests
         Dim form As FTMainForm = StartProgram()
         WaitForDrive(form, drive)
         ' The drive is chosen from the drive menu, as the user does
-        form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = drive.Root).PerformClick()
+        DriveMenuItem(form, drive.Root).PerformClick()
         For i As Integer = 0 To form.AllFolders.Items.Count - 1
             form.AllFolders.Items(i).Checked = (i = row)
         Next
         form.btn_sync.PerformClick()
         ' IsEstablished closes the shared connection, so it is asked only once the sync has ended
-        Assert.True(WaitFor(Function() Not form.IsBusy) AndAlso form.IsEstablished(drive.Drive.DrivePlug2SyncID), "The first full sync did not end.")
+        Assert.True(PumpUntil(Function() Not form.IsBusy, 60000) AndAlso form.IsEstablished(drive.Drive.DrivePlug2SyncID), "The first full sync did not end.")
         AddHandler form.ImmediateFileSyncAgent.OnLastSyncTimeUpdate, Sub(t As Date) LastSyncTimes.Add(t)
         AddHandler form.ImmediateOutlookSyncAgent.OnLastSyncTimeUpdate, Sub(t As Date) LastSyncTimes.Add(t)
         Return form
@@ -73,12 +59,12 @@ Public Class InstantSyncTests
 
                 Dim saved As Date = Now
                 File.WriteAllText(onPc, "saved on the PC")
-                Assert.True(WaitFor(Function() File.Exists(onDrive) AndAlso LastSyncRaisedSince(saved)), "The file did not reach the drive.")
+                Assert.True(PumpUntil(Function() File.Exists(onDrive) AndAlso LastSyncRaisedSince(saved), 60000), "The file did not reach the drive.")
                 Assert.Equal("saved on the PC", File.ReadAllText(onDrive))
 
                 Dim changed As Date = Now
                 File.WriteAllText(onDrive, "changed on the drive")
-                Assert.True(WaitFor(Function() File.ReadAllText(onPc) = "changed on the drive" AndAlso LastSyncRaisedSince(changed)), "The change did not come back.")
+                Assert.True(PumpUntil(Function() File.ReadAllText(onPc) = "changed on the drive" AndAlso LastSyncRaisedSince(changed), 60000), "The change did not come back.")
             Finally
                 ShutDown(form)
             End Try
@@ -100,11 +86,11 @@ Public Class InstantSyncTests
                 Dim item As RDOMail = profile.GetDefaultFolder(rdoDefaultFolders.olFolderInbox).Items.Add("IPM.Note")
                 item.Subject = subject
                 item.Save()
-                Assert.True(WaitFor(Function() FindItem(driveStore.IPMRootFolder, subject) IsNot Nothing AndAlso LastSyncRaisedSince(added)), "The item did not reach the drive PST.")
+                Assert.True(PumpUntil(Function() FindItem(driveStore.IPMRootFolder, subject) IsNot Nothing AndAlso LastSyncRaisedSince(added), 60000), "The item did not reach the drive PST.")
 
                 Dim deleted As Date = Now
                 FindItem(driveStore.IPMRootFolder, subject).Delete()
-                Assert.True(WaitFor(Function() FindItem(profile.GetDefaultFolder(rdoDefaultFolders.olFolderInbox), subject) Is Nothing AndAlso LastSyncRaisedSince(deleted)), "The item deleted on the drive stayed in the profile.")
+                Assert.True(PumpUntil(Function() FindItem(profile.GetDefaultFolder(rdoDefaultFolders.olFolderInbox), subject) Is Nothing AndAlso LastSyncRaisedSince(deleted), 60000), "The item deleted on the drive stayed in the profile.")
             Finally
                 drivePst.Logoff()
                 profile.Logoff()

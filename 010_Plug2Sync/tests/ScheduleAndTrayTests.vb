@@ -76,11 +76,7 @@ Public Class ScheduleAndTrayTests
                     SetSchedule(kind, Now)
                     Run(form, "TimerAutoSync_Tick", Nothing, EventArgs.Empty)
                     Assert.True(form.IsBusy, kind & " at its time")
-                    Dim until As Date = Now.AddSeconds(30)
-                    While form.IsBusy AndAlso Now < until
-                        Application.DoEvents()
-                    End While
-                    Assert.False(form.IsBusy, kind & " sync did not end")
+                    Assert.True(PumpUntil(Function() Not form.IsBusy, 30000), kind & " sync did not end")
                 Next
             Finally
                 ShutDown(form)

@@ -21,24 +21,32 @@ Public Module TestProgram
     Public Sub ShutDown(ByVal form As FTMainForm)
         GetType(Form).GetMethod("OnFormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, New Object() {New FormClosingEventArgs(CloseReason.ApplicationExitCall, False)})
         ' A run that was going on ends before the next test starts the program again; the process ends the drive monitor at exit.
-        Dim clock As Stopwatch = Stopwatch.StartNew()
-        While (form.IsBusy OrElse form.ImmediateFileSyncAgent.IsWorking) AndAlso clock.ElapsedMilliseconds < 30000
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
+        PumpUntil(Function() Not (form.IsBusy OrElse form.ImmediateFileSyncAgent.IsWorking), 30000)
         CType(GetType(FTMainForm).GetProperty("DriveWatcher", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), IDisposable)?.Dispose()
         form.Dispose()
     End Sub
 
-    ''' <summary>Waits until the main window has taken in a drive that was just mounted (it is in the drive menu).</summary>
-    Public Sub WaitForDrive(ByVal form As FTMainForm, ByVal drive As TestDrive)
+    ''' <summary>Pumps the windows' messages until the condition holds or the time is up; returns the condition.</summary>
+    Public Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal milliseconds As Integer) As Boolean
         Dim clock As Stopwatch = Stopwatch.StartNew()
-        While clock.ElapsedMilliseconds < 10000 AndAlso Not form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Any(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = drive.Root)
+        While clock.ElapsedMilliseconds < milliseconds
             Application.DoEvents()
+            If condition() Then Return True
             Thread.Sleep(20)
         End While
+        Return condition()
+    End Function
+
+    ''' <summary>Waits until the main window has taken in a drive that was just mounted (it is in the drive menu).</summary>
+    Public Sub WaitForDrive(ByVal form As FTMainForm, ByVal drive As TestDrive)
+        PumpUntil(Function() DriveMenuItem(form, drive.Root) IsNot Nothing, 10000)
         Application.DoEvents()
     End Sub
+
+    ''' <summary>The drive menu's item of the drive at root, or Nothing.</summary>
+    Public Function DriveMenuItem(ByVal form As FTMainForm, ByVal root As String) As ToolStripItem
+        Return form.btn_netbook.ContextMenuStrip.Items.Cast(Of ToolStripItem)().FirstOrDefault(Function(i) TypeOf i.Tag Is JaldaRel.Utils.DriveMonitor.FTDrive AndAlso CType(i.Tag, JaldaRel.Utils.DriveMonitor.FTDrive).DriveLetter = root)
+    End Function
 
     ''' <summary>
     ''' Runs a full sync as the main window starts it and waits for its end, pumping the windows' messages
