@@ -147,12 +147,13 @@ namespace JaldaRel.FileSyncCommon
 
         public bool IsFiltered(FileInfo file)
         {
+            // A missing file (one deleted since the last sync) has no size or dates: only its type can filter it
             // if file size more allowed do not process it
-            if (skipLargeFiles && ((file.Length) >= (skipFileSize * 1024)))
+            if (skipLargeFiles && file.Exists && ((file.Length) >= (skipFileSize * 1024)))
                 return true;
 
             // if file wasn't modified within sync period, do not process it
-            if (syncPeriod > 0)
+            if (syncPeriod > 0 && file.Exists)
             {
                 DateTime date;
                 if (file.LastWriteTime > file.CreationTime)

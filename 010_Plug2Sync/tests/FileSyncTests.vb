@@ -71,6 +71,30 @@ Public Class FileSyncTests
     <InlineData(True)>
     <InlineData(False)>
     Public Sub AFileDeletedOnOneSideIsDeletedOnTheOther(ByVal permanently As Boolean)
+        DeleteOnEachSide(permanently)
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub WithASizeOrDateFilterOnDeletionsStillReachTheOtherSide(ByVal bySize As Boolean)
+        Dim filters = SettingsFileFilters.Default
+        filters.MyPicsSkipLargeFiles = bySize
+        filters.MyPicsSkipFilesSize = "1"
+        filters.MyPicsSkipFileSizeUnits = 1
+        filters.MyPicsSyncPeriod = If(bySize, 0, 7)
+        filters.Save()
+        Try
+            DeleteOnEachSide(False)
+        Finally
+            filters.MyPicsSkipLargeFiles = False
+            filters.MyPicsSyncPeriod = 0
+            filters.Save()
+        End Try
+    End Sub
+
+    ''' <summary>Syncs two files of Pictures, deletes one on the PC and the other on the drive, and syncs again: both are gone from both sides.</summary>
+    Private Sub DeleteOnEachSide(ByVal permanently As Boolean)
         Dim options = SettingsFormDeletionOptions.Default
         options.DeleteOnCurrent = True
         options.DeleteOnDrive = True
