@@ -552,7 +552,7 @@ Public Class FTFolderSynchronization
                         If IO.Directory.Exists(RealPathPC) Then
                             ' UICancelOption.ThrowException turns a cancelled error dialog into an
                             ' exception, which is logged here.
-                            My.Computer.FileSystem.DeleteDirectory(RealPathPC, FileIO.UIOption.OnlyErrorDialogs, IIf(DeletionSettings.IsDeletedPermanently, FileIO.RecycleOption.DeletePermanently, FileIO.RecycleOption.SendToRecycleBin), FileIO.UICancelOption.ThrowException)
+                            RecycleBin.FileSystem.DeleteDirectory(RealPathPC, FileIO.UIOption.OnlyErrorDialogs, IIf(DeletionSettings.IsDeletedPermanently, FileIO.RecycleOption.DeletePermanently, FileIO.RecycleOption.SendToRecycleBin), FileIO.UICancelOption.ThrowException)
                         End If
                         FTDbProvider.RemoveFileFolderMetadata(VirtualPath, RealPathPC, Me.DriveID)
                     End If

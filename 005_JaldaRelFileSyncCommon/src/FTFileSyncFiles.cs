@@ -210,7 +210,7 @@ namespace JaldaRel.FileSyncCommon
                     if (deletePermanently)
                         FileSystem.DeleteFile(filePath, UIOption.OnlyErrorDialogs, RecycleOption.DeletePermanently);
                     else
-                        FileSystem.DeleteFile(filePath, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin);
+                        RecycleBin.FileSystem.DeleteFile(filePath, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin);
                 }
             }
             catch (System.Exception e)

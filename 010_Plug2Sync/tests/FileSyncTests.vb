@@ -71,8 +71,33 @@ Public Class FileSyncTests
     <InlineData(True)>
     <InlineData(False)>
     Public Sub AFileDeletedOnOneSideIsDeletedOnTheOther(ByVal permanently As Boolean)
-        DeleteOnEachSide(permanently)
+        Directory.CreateDirectory(Path.Combine(Pics, "sub"))
+        Write(Path.Combine(Pics, "sub", "s.txt"), "3", -5)
+        DeleteOnEachSide(permanently, Sub() Directory.Delete(Path.Combine(DrivePics, "sub"), True))
+        Assert.False(Directory.Exists(Path.Combine(Pics, "sub")))
+        ' Not permanently, the PC's copies go to the desktop's trash, each with its .trashinfo
+        Dim file As String = InTrash(Path.Combine(Pics, "drive.txt")), folder As String = InTrash(Path.Combine(Pics, "sub"))
+        If permanently Then
+            Assert.Equal({Nothing, Nothing}, {file, folder})
+        Else
+            Assert.Equal("2", IO.File.ReadAllText(file))
+            Assert.Equal("3", IO.File.ReadAllText(Path.Combine(folder, "s.txt")))
+        End If
     End Sub
+
+    ''' <summary>What the test home's trash holds of the original path, as its .trashinfo says (Path, DeletionDate), or Nothing.</summary>
+    Private Shared Function InTrash(ByVal original As String) As String
+        Dim trash As String = Path.Combine(Environment.GetEnvironmentVariable("XDG_DATA_HOME"), "Trash")
+        If Not Directory.Exists(Path.Combine(trash, "info")) Then Return Nothing
+        For Each info As String In Directory.GetFiles(Path.Combine(trash, "info"), "*.trashinfo")
+            Dim lines() As String = IO.File.ReadAllLines(info)
+            If lines(0) = "[Trash Info]" AndAlso lines.Any(Function(l) l.StartsWith("Path=") AndAlso Uri.UnescapeDataString(l.Substring(5)) = original) Then
+                Assert.True(Date.Now - Date.ParseExact(lines.Single(Function(l) l.StartsWith("DeletionDate=")).Substring(13), "yyyy-MM-ddTHH:mm:ss", Nothing) < TimeSpan.FromMinutes(5))
+                Return Path.Combine(trash, "files", Path.GetFileNameWithoutExtension(info))
+            End If
+        Next
+        Return Nothing
+    End Function
 
     <Theory>
     <InlineData(True)>
@@ -94,7 +119,7 @@ Public Class FileSyncTests
     End Sub
 
     ''' <summary>Syncs two files of Pictures, deletes one on the PC and the other on the drive, and syncs again: both are gone from both sides.</summary>
-    Private Sub DeleteOnEachSide(ByVal permanently As Boolean)
+    Private Sub DeleteOnEachSide(ByVal permanently As Boolean, Optional ByVal alsoOnTheDrive As Action = Nothing)
         Dim options = SettingsFormDeletionOptions.Default
         options.DeleteOnCurrent = True
         options.DeleteOnDrive = True
@@ -106,6 +131,7 @@ Public Class FileSyncTests
 
         File.Delete(Path.Combine(Pics, "pc.txt"))
         File.Delete(Path.Combine(DrivePics, "drive.txt"))
+        alsoOnTheDrive?.Invoke()
         Assert.True(Sync(FT.MyPictures))
         Assert.False(File.Exists(Path.Combine(DrivePics, "pc.txt")))
         Assert.False(File.Exists(Path.Combine(Pics, "drive.txt")))
