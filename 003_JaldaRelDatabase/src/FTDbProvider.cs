@@ -584,6 +584,7 @@ namespace JaldaRel.Database
                         else
                         {
                             reader.Close();
+                            cmd.Parameters.Clear();
                             cmd.CommandText = string.Format("INSERT INTO tblFiles (FileName, LastModificationTime1, LastModificationTime2, FolderID) VALUES (?, {0}, {1}, {2})", time1, time2, fileFolderID);
                             SQLiteParameter fileName = cmd.Parameters.Add("FileName", DbType.String);
                             fileName.Value = fileNameNew;
