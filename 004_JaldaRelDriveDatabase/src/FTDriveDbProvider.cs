@@ -319,7 +319,7 @@ namespace JaldaRel.DriveDatabase
                 }
                 else
                 {
-                    if (folders.Count <= 1)
+                    if (folders.Count <= 0)
                     {
                         folders = GetPartnersIgnoredFolders();
 

@@ -102,6 +102,13 @@ namespace JaldaRel.DriveDatabase.Tests
                 Dictionary<string, FTIgnoredFolder> folders = db.GetIgnoredFolders("PCSTORE", "DEVSTORE", out partners);
                 Assert.False(folders["0001"].IsIgnored);
                 Assert.True(folders["0002"].IsIgnored);
+
+                // A pair with a single folder of its own keeps it rather than taking its partners' folders
+                int other = db.AddStorePair("PCSTORE", "OTHERSTORE", "");
+                db.AddIgnoredFolder("0003", "\\\\Personal\\Drafts", true, other);
+                folders = db.GetIgnoredFolders("PCSTORE", "OTHERSTORE", out partners);
+                Assert.Equal(new[] { "0003" }, folders.Keys);
+                Assert.False(partners);
             }
         }
     }
