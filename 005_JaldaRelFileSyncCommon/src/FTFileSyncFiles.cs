@@ -96,7 +96,7 @@ namespace JaldaRel.FileSyncCommon
                 FileInfo destFileInfo = new FileInfo(destFileName);
                 if ((destFileInfo != null) && (destFileInfo.Exists) && (destFileInfo.IsReadOnly))
                     destFileInfo.IsReadOnly = false;
-                File.Move(sourceFileName, destFileName);
+                FileSystem.MoveFile(sourceFileName, destFileName, true);
             }
             catch (System.Exception e)
             {
