@@ -1,8 +1,8 @@
 /*
- * Stand-in for Windows DLL entry points that Mono on Linux lacks (see PROJECT.md):
- *   kernel32  GetPrivateProfileStringA   (010 ModuleGetStrings.vb:5, reads English.ini etc.)
- *   kernel32  RegisterApplicationRestart (010 FTMainForm.vb:133, answers S_OK)
- *   shfolder  SHGetFolderPath            (009 Untitled-1.cs:47, CSIDL_MYVIDEO only)
+ * Stand-in for Windows DLL entry points that Mono on Linux lacks (see README.md):
+ *   kernel32  GetPrivateProfileStringA   (Plug2Sync ModuleGetStrings.vb:5, reads English.ini etc.)
+ *   kernel32  RegisterApplicationRestart (Plug2Sync FTMainForm.vb:133, answers S_OK)
+ *   shfolder  SHGetFolderPath            (JaldaRel.Utils FTEnviroment.cs:47, CSIDL_MYVIDEO only)
  * Built into libplug2syncwin.so by stubs/native/native.targets and mapped with <dllmap>
  * in the config file of the assembly that declares the function.
  */
