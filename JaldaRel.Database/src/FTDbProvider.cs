@@ -501,8 +501,8 @@ namespace JaldaRel.Database
                 using (SQLiteCommand cmd = FTDbHelper.SQLConnection.CreateCommand())
                 {
                     cmd.CommandText = "SELECT VirtualFolderName FROM tblFileFolders WHERE RealFolderName = ? AND SyncID = (SELECT ID FROM tblDevices WHERE SyncID = ?)";
-                    SQLiteParameter virtualFolderNameParameter = cmd.Parameters.Add("FolderPath", DbType.String);
-                    virtualFolderNameParameter.Value = realFolderName;
+                    SQLiteParameter realFolderNameParameter = cmd.Parameters.Add("FolderPath", DbType.String);
+                    realFolderNameParameter.Value = realFolderName;
                     SQLiteParameter driveIDParameter = cmd.Parameters.Add("DriveID", DbType.String);
                     driveIDParameter.Value = driveID;
                     using (SQLiteDataReader reader = cmd.ExecuteReader())
@@ -742,8 +742,7 @@ namespace JaldaRel.Database
                 using (SQLiteCommand cmd = FTDbHelper.SQLConnection.CreateCommand())
                 {
                     cmd.CommandText = "SELECT Password from tblStores WHERE FilePath = @FilePath";
-                    SQLiteParameter filePathParam = new SQLiteParameter("@FilePath", filePath);
-                    cmd.Parameters.Add(filePathParam);
+                    cmd.Parameters.Add(new SQLiteParameter("@FilePath", filePath));
                     
                     using (SQLiteDataReader reader = cmd.ExecuteReader())
                     {
@@ -774,10 +773,8 @@ namespace JaldaRel.Database
                 using (SQLiteCommand cmd = FTDbHelper.SQLConnection.CreateCommand())
                 {
                     cmd.CommandText = "SELECT Password from tblStores WHERE FilePath = @FilePath";
-                    SQLiteParameter filePathParam = new SQLiteParameter("@FilePath", filePath);
-                    cmd.Parameters.Add(filePathParam);
-                    SQLiteParameter passwordParam = new SQLiteParameter("@Password", password);
-                    cmd.Parameters.Add(passwordParam);
+                    cmd.Parameters.Add(new SQLiteParameter("@FilePath", filePath));
+                    cmd.Parameters.Add(new SQLiteParameter("@Password", password));
 
                     string queryString = "";
                     using (SQLiteDataReader reader = cmd.ExecuteReader())

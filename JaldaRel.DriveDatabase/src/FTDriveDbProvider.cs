@@ -1165,7 +1165,7 @@ namespace JaldaRel.DriveDatabase
                 }
 
                 FTIgnoredFolder sourceFolder = null;
-                FTIgnoredFolder targetFolder = null;
+                FTIgnoredFolder parentFolder = null;
 
                 using (SQLiteCommand command = this.Connection.CreateCommand())
                 {
@@ -1208,14 +1208,14 @@ namespace JaldaRel.DriveDatabase
                                 ignoreBool = true;
                             }
 
-                            targetFolder = new FTIgnoredFolder(parentEntryID, ignoreBool);
+                            parentFolder = new FTIgnoredFolder(parentEntryID, ignoreBool);
                         }
 
                         reader.Close();
                     }
                 }
 
-                return new FTIgnoredFolder[] { sourceFolder, targetFolder };
+                return new FTIgnoredFolder[] { sourceFolder, parentFolder };
             }
             catch (Exception ex)
             {

@@ -14,8 +14,7 @@ namespace JaldaRel.FileSyncCommon
                                                 , FTFileSyncFolders.FTSpecialFolders dataType)
         {
             string virtualFolder = FTFileSyncFolders.GetVirtualEntryPath(sourceFilePath);
-            string path = FTFileSyncFolders.GetDriveRealEntryPath(virtualFolder, drive, dataType, "");
-            return path;
+            return FTFileSyncFolders.GetDriveRealEntryPath(virtualFolder, drive, dataType, "");
         }
 
         public static bool IsFileLocked(string filePath)
@@ -148,8 +147,7 @@ namespace JaldaRel.FileSyncCommon
 
         static public void DeleteFile(string fileName, string folderPath, bool deletePermanently)
         {
-            string path = Path.Combine(folderPath, fileName);
-            RemoveFile(path, deletePermanently);
+            RemoveFile(Path.Combine(folderPath, fileName), deletePermanently);
         }
 
         static public void DeleteDirectory(string folderName)

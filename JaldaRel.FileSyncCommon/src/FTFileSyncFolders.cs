@@ -155,7 +155,7 @@ namespace JaldaRel.FileSyncCommon
 
         public static string GetDriveVirtualEntryPath(string entryPath, string drive)
         {
-            for (int specialFolder = 1; specialFolder <= 7; specialFolder++)
+            for (int specialFolder = (int)FTSpecialFolders.Favorites; specialFolder <= (int)FTSpecialFolders.Other; specialFolder++)
             {
                 string driveRoot = GetDriveFolderPath((FTSpecialFolders)specialFolder, drive);
 
@@ -190,7 +190,7 @@ namespace JaldaRel.FileSyncCommon
             string resultPath = entryPath;
             bool specialFolderFound = false;
 
-            for (int specialFolder = 1; specialFolder <= 7; specialFolder++)
+            for (int specialFolder = (int)FTSpecialFolders.Favorites; specialFolder <= (int)FTSpecialFolders.Other; specialFolder++)
             {
                 if((specialFolder != (int)FTSpecialFolders.MySyncDocs) && (specialFolder != (int)FTSpecialFolders.Other))
                 {
@@ -253,9 +253,7 @@ namespace JaldaRel.FileSyncCommon
                 entryRealPath = entryRealPath.Substring(1);
             }
 
-            string result = Path.Combine(rootRealPath, entryRealPath);
-
-            return result;
+            return Path.Combine(rootRealPath, entryRealPath);
         }
 
         private string GetRealEntryPathEx(string entryPath, FTSpecialFolders folderType)
@@ -264,7 +262,7 @@ namespace JaldaRel.FileSyncCommon
 
             if (specialFolder != string.Format("{{{0}}}", (int)FTSpecialFolders.MySyncDocs) && specialFolder != string.Format("{{{0}}}", (int)FTSpecialFolders.Other)) 
             {
-                for (int folder = 1; folder <= 5; folder++)
+                for (int folder = (int)FTSpecialFolders.Favorites; folder <= (int)FTSpecialFolders.MyVideos; folder++)
                 {
                     if (entryPath.Substring(0, 3) == string.Format("{{{0}}}", folder))
                     {
@@ -313,23 +311,21 @@ namespace JaldaRel.FileSyncCommon
                 entryRealPath = entryRealPath.Substring(1);
             }
 
-            string result = Path.Combine(rootRealPath, entryRealPath);
-
-            return result;
+            return Path.Combine(rootRealPath, entryRealPath);
         }
 
         private static string GetDriveRealEntryPathEx(string entryPath, string drive, FTSpecialFolders dataType)
         {
             if (entryPath.Length > 3 && entryPath.Substring(0, 3) != string.Format("{{{0}}}", (int)dataType))
             {
-                string driveMyDocs = GetCustomFolderPathDrive(dataType, drive);
+                string driveFolderPath = GetCustomFolderPathDrive(dataType, drive);
 
                 string folders = entryPath.Substring(4);
 
-                return Path.Combine(driveMyDocs, folders);
+                return Path.Combine(driveFolderPath, folders);
             }
 
-            for (int folder = 1; folder <= 7; folder++)
+            for (int folder = (int)FTSpecialFolders.Favorites; folder <= (int)FTSpecialFolders.Other; folder++)
             {
                 if (entryPath.Substring(0, 3) == string.Format("{{{0}}}", folder))
                 {

@@ -140,17 +140,15 @@ namespace JaldaRel.Helpers
 
         public static void ApplyFilter(TableFilter tableFilter, IRDOFolder folder, object filterSettings)
         {
-            TableFilter tFilter = null;
             try
             {
                 if (filterSettings == null)
                     return;
                 bool filterApplyed = false;
-                rdoItemType rule = folder.DefaultItemType;
-                tFilter = tableFilter;
-                tFilter.Clear();
-                IRestrictionAnd and = tFilter.SetKind(RestrictionKind.RES_AND) as IRestrictionAnd;
-                switch (rule)
+                rdoItemType itemType = folder.DefaultItemType;
+                tableFilter.Clear();
+                IRestrictionAnd and = tableFilter.SetKind(RestrictionKind.RES_AND) as IRestrictionAnd;
+                switch (itemType)
                 {
                     case rdoItemType.olAppointmentItem:
                         FTAppointmentsFilter appSettings = filterSettings as FTAppointmentsFilter;
@@ -332,7 +330,7 @@ namespace JaldaRel.Helpers
                         break;
                 }
                 if (filterApplyed)
-                    tFilter.Restrict();
+                    tableFilter.Restrict();
             }
             catch (Exception e){
                 FTLog.Error(e.Message);
