@@ -393,10 +393,10 @@ Public Class FTFolderSynchronization
                         DirInfo2 = DirsEnum2.Current.Value
                     ElseIf dir1name.CompareTo(dir2name) < 0 Then
 
-                        Dim DrivePCPath As String = FTDbProvider.GetFileFoldersVirtualPath(DirInfo1.FullName, Me.DriveID)
-                        If String.IsNullOrEmpty(DrivePCPath) Then DrivePCPath = FTFileSyncFolders.GetVirtualEntryPath(DirInfo1.FullName)
+                        Dim VirtualPath As String = FTDbProvider.GetFileFoldersVirtualPath(DirInfo1.FullName, Me.DriveID)
+                        If String.IsNullOrEmpty(VirtualPath) Then VirtualPath = FTFileSyncFolders.GetVirtualEntryPath(DirInfo1.FullName)
                         Dim subfoldersync As Boolean = False
-                        AddSyncedFolder(DrivePCPath, DirInfo1.FullName, FoldersToSync, IgnoredFolders, ParentSync, subfoldersync, fileFilter, String.Empty, FolderType, CustomFolders)
+                        AddSyncedFolder(VirtualPath, DirInfo1.FullName, FoldersToSync, IgnoredFolders, ParentSync, subfoldersync, fileFilter, String.Empty, FolderType, CustomFolders)
                         ConstructSyncFolders(DirInfo1, Nothing, FoldersToSync, IgnoredFolders, subfoldersync, fileFilter, FileSyncFolders, FolderType, RootPath, CustomFolders)
 
                         DirsEnum1.MoveNext()

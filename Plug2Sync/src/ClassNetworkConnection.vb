@@ -108,21 +108,21 @@
             ' provider.
             nr = Nothing
             nr.lpRemoteName = NetworkPath
-            nr.dwDisplayType = 0 ' RESOURCEDISPLAYTYPE_GENERIC
+            nr.dwDisplayType = RESOURCEDISPLAYTYPE_GENERIC
             nr.dwUsage = 0
             nr.dwScope = 0
             nr.lpLocalName = Nothing
-            Dim lstr As String = Nothing
-            Dim lprs As String = Nothing
-            nr.dwType = 0 ' RESOURCETYPE_ANY
+            Dim Password As String = Nothing
+            Dim UserName As String = Nothing
+            nr.dwType = RESOURCETYPE_ANY
             Dim res As Integer
             ' Null user and password try the current logon credentials first, with no prompt.
-            res = WNetAddConnection2(nr, lstr, lprs, CONNECT_UPDATE_PROFILE)
+            res = WNetAddConnection2(nr, Password, UserName, CONNECT_UPDATE_PROFILE)
 
-            If res <> 0 Then
+            If res <> NO_ERROR Then
                 ' 8 + &H1000 = &H1008. The flags share no bits, so + acts as Or. This retry lets
                 ' Windows show the credential dialog and keep a remembered password.
-                res = WNetAddConnection2(nr, lstr, lprs, CONNECT_INTERACTIVE + CONNECT_CMD_SAVECRED)
+                res = WNetAddConnection2(nr, Password, UserName, CONNECT_INTERACTIVE + CONNECT_CMD_SAVECRED)
             End If
 
         Catch ex As Exception

@@ -146,9 +146,9 @@ Public Class FTListView
     End Sub
 
     Protected Overrides Sub OnDrawSubItem(ByVal e As DrawListViewSubItemEventArgs)
-        ' Despite its name, this is True when the row is listed in DisabledIndexes. Such a row
-        ' gets its checkbox and links disabled and is unchecked.
-        Dim enabled As Boolean = DisabledIndexes.Contains(e.Item.Index)
+        ' True when the row is listed in DisabledIndexes. Such a row gets its checkbox and links
+        ' disabled and is unchecked.
+        Dim disabled As Boolean = DisabledIndexes.Contains(e.Item.Index)
         If e.ColumnIndex = 0 Then
             e.DrawBackground()
             Dim cb As CheckBox = Nothing
@@ -157,7 +157,7 @@ Public Class FTListView
             Dim cb_name As String = "cb_" & e.ItemIndex
             If Me.Controls.Item(cb_name) IsNot Nothing Then
                 cb = CType(Me.Controls.Item(cb_name), CheckBox)
-                If enabled Then
+                If disabled Then
                     If cb.Enabled Then
                         cb.Enabled = False
                     End If
@@ -191,7 +191,7 @@ Public Class FTListView
                     ' DisabledIndexes.
                     .Enabled = CBool(e.Item.Tag)
 
-                    If enabled Then
+                    If disabled Then
                         If .Checked Then
                             .Checked = False
                         End If
@@ -238,7 +238,7 @@ Public Class FTListView
             ' row is in DisabledIndexes.
             If Not Me.Enabled Or Not CBool(e.Item.Tag) Then
                 e.Graphics.DrawImageUnscaled(MainWindowImagesDisabled(e.ItemIndex), New Point(e.SubItem.Bounds.X + 28, ImageTopPos))
-            ElseIf enabled Then
+            ElseIf disabled Then
                 e.Graphics.DrawImageUnscaled(MainWindowImagesDisabled(e.ItemIndex), New Point(e.SubItem.Bounds.X + 28, ImageTopPos))
             Else
                 e.Graphics.DrawImageUnscaled(MainWindowImagesEnabled(e.ItemIndex), New Point(e.SubItem.Bounds.X + 28, ImageTopPos))
@@ -253,7 +253,7 @@ Public Class FTListView
             If Me.Controls.Item(link1_name) IsNot Nothing Then
                 link1 = CType(Me.Controls.Item(link1_name), LinkLabel)
                 With link1
-                    If enabled Then
+                    If disabled Then
                         If .Enabled Then
                             .Enabled = False
                         End If
@@ -274,7 +274,7 @@ Public Class FTListView
                     .AutoSize = True
                     .Visible = False
                     .BackColor = Color.Transparent
-                    If enabled Then
+                    If disabled Then
                         If .Enabled Then
                             .Enabled = False
                         End If
@@ -296,7 +296,7 @@ Public Class FTListView
             If Me.Controls.Item(link2_name) IsNot Nothing Then
                 link2 = CType(Me.Controls.Item(link2_name), LinkLabel)
                 With link2
-                    If enabled Then
+                    If disabled Then
                         If .Enabled Then
                             .Enabled = False
                         End If
@@ -317,7 +317,7 @@ Public Class FTListView
                     .AutoSize = True
                     .Visible = False
                     .BackColor = Color.Transparent
-                    If enabled Then
+                    If disabled Then
                         If .Enabled Then
                             .Enabled = False
                         End If

@@ -100,11 +100,11 @@ Partial Public Class FTMainForm
             Cursor = Cursors.WaitCursor
             SuspendLayout()
 
-            Dim mCurrentdriveID As String
-            mCurrentdriveID = String.Empty
+            Dim mDevicePath As String
+            mDevicePath = String.Empty
             If ActiveDrive IsNot Nothing Then
-                mCurrentdriveID = ActiveDrive.DriveInfo.RootDirectory.FullName
-                mCurrentdriveID = Path.Combine(mCurrentdriveID, "Plug2Sync")
+                mDevicePath = ActiveDrive.DriveInfo.RootDirectory.FullName
+                mDevicePath = Path.Combine(mDevicePath, "Plug2Sync")
             End If
             ' Trial and expired states both pass True; only Activated passes False.
             Dim mWhatISync As New FormSyncOutlookList(ActiveDrive.DriveLetter, GetActivationState <>
@@ -178,12 +178,12 @@ Partial Public Class FTMainForm
             '-- Get the default path
             HeaderLine = FTFileSyncFolders.GetFolderPath(CType(SyncDataTypes(CInt(SyncType)), FTFileSyncFolders.FTSpecialFolders))
 
-            Dim mCurrentdriveID As String
+            Dim mDevicePath As String
 
-            mCurrentdriveID = String.Empty
+            mDevicePath = String.Empty
             If ActiveDrive IsNot Nothing Then
-                mCurrentdriveID = ActiveDrive.DriveInfo.RootDirectory.FullName
-                mCurrentdriveID = Path.Combine(mCurrentdriveID, "Plug2Sync")
+                mDevicePath = ActiveDrive.DriveInfo.RootDirectory.FullName
+                mDevicePath = Path.Combine(mDevicePath, "Plug2Sync")
             End If
 
             Dim mCustomFolders As FTCustomFolders
@@ -203,7 +203,7 @@ Partial Public Class FTMainForm
             ' so all three must keep the same order.
             mWhatISync = New FormSyncFolderList(Location_Descriptions(CInt(SyncType)),
                                              CType(SyncDataTypes(CInt(SyncType)), FTFileSyncFolders.FTSpecialFolders), ActiveDrive.DriveLetter,
-                                             mCurrentdriveID, mCustomFolders, GetActivationState <>
+                                             mDevicePath, mCustomFolders, GetActivationState <>
                                              FTActivationState.Activated, mConnected)
 
             mWhatISync.RootPath = HeaderLine

@@ -41,7 +41,7 @@ Public Class FTMainSync
     Private SyncOutlook As Boolean
     Private IsFilesWereDeleted As Boolean = False
 
-    Public Event SyncComplete(ByVal SyncStopped As FTSyncStatus, ByVal EnableImmediateMode As Boolean, ByVal IsFilesWereDeleted As Boolean)
+    Public Event SyncComplete(ByVal SyncStatus As FTSyncStatus, ByVal EnableImmediateMode As Boolean, ByVal IsFilesWereDeleted As Boolean)
     Public Event ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs)
 
     Private WithEvents AppChange As FTApplySyncChanges = Nothing
@@ -407,16 +407,16 @@ Public Class FTMainSync
                 Try
                     ' The default store's drive PST was already paired in the loop above.
                     If System.IO.Path.GetFileName(pstFile) = FTGlobals.GetDefaultPstName(tmpRdoSession1, syncPstFolder) Then Continue For
-                    Dim isNotInAdded As Boolean = False
+                    Dim isAlreadyPaired As Boolean = False
                     For Each syncStore As JaldaRel.Synchronization.FTPlug2SyncStore In Plug2SyncRdoStores.Values
                         ' A drive file counts as matched when its path equals a paired store's
                         ' RightStore PST path.
                         If DirectCast(syncStore.RightStore, Redemption.RDOPstStore).PstPath = pstFile Then
-                            isNotInAdded = True
+                            isAlreadyPaired = True
                             Exit For
                         End If
                     Next
-                    If isNotInAdded = False Then
+                    If isAlreadyPaired = False Then
                         ' A drive PST with no matching store gets a new PST of the same name
                         ' beside the default store's file, e.g. default "C:\Mail\Outlook.pst" and
                         ' drive "Work.pst" give "C:\Mail\Work.pst". The cast needs the default

@@ -302,12 +302,12 @@ Imports JaldaRel.OutlookFilters
                                 ' Trial mode never syncs right-side folders; it only records them.
                                 ' A folder not yet recorded gets True, and a recorded one keeps
                                 ' its IsIgnored value.
-                                Dim isSynchronized As Boolean = True
+                                Dim isIgnored As Boolean = True
                                 If Not ignoredFolders.ContainsKey(CurrentFolder.EntryID) Then
-                                    Call DriveDbProvider.AddIgnoredFolder(CurrentFolder.EntryID, CurrentFolder.FolderPath, isSynchronized, SyncID)
+                                    Call DriveDbProvider.AddIgnoredFolder(CurrentFolder.EntryID, CurrentFolder.FolderPath, isIgnored, SyncID)
                                 Else
-                                    isSynchronized = ignoredFolders(CurrentFolder.EntryID).IsIgnored
-                                    Call DriveDbProvider.AddIgnoredFolder(CurrentFolder.EntryID, CurrentFolder.FolderPath, isSynchronized, SyncID)
+                                    isIgnored = ignoredFolders(CurrentFolder.EntryID).IsIgnored
+                                    Call DriveDbProvider.AddIgnoredFolder(CurrentFolder.EntryID, CurrentFolder.FolderPath, isIgnored, SyncID)
                                 End If
 
                             End If
@@ -405,13 +405,13 @@ Imports JaldaRel.OutlookFilters
                         ' value and marks new ones True.
                         If IsTrial Then
 
-                            Dim isFirstSyncFolders As Boolean = True
+                            Dim isIgnored As Boolean = True
 
                             If (IgnoredFolders.ContainsKey(Subfolder.EntryID)) Then
-                                isFirstSyncFolders = IgnoredFolders(Subfolder.EntryID).IsIgnored
+                                isIgnored = IgnoredFolders(Subfolder.EntryID).IsIgnored
                             End If
 
-                            Call DriveDbProvider.AddIgnoredFolder(Subfolder.EntryID, Subfolder.FolderPath, isFirstSyncFolders, DriveSyncID)
+                            Call DriveDbProvider.AddIgnoredFolder(Subfolder.EntryID, Subfolder.FolderPath, isIgnored, DriveSyncID)
                         Else
                             ' Read before SyncFolder, which may delete the subfolder or move it to
                             ' Deleted Items and then return False. Reading these afterwards could

@@ -101,7 +101,7 @@ Public Class FormCalendarFilters
     ''' The designer starts this unchecked with the text box disabled, which matches the Else
     ''' branch.
     ''' </summary>
-    Private Sub CheckBoxSyncOnlyMails_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBoxSyncOnlyWeeks.CheckedChanged
+    Private Sub CheckBoxSyncOnlyWeeks_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBoxSyncOnlyWeeks.CheckedChanged
         Try
             If CheckBoxSyncOnlyWeeks.Checked Then
                 TextBoxLastWeeks.Enabled = True

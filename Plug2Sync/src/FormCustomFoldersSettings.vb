@@ -9,7 +9,7 @@ Public Class FormCustomFoldersSettings
             ' ValidateFolders must run first. It copies each box's Text into Path and expands
             ' special-folder shortcuts, and the sync check and SaveSettings read only Path.
             If Me.ValidateFolders() Then
-                If Me.AreFoldersMarkedForSync() Then
+                If Me.AreFoldersNotYetSynced() Then
                     Me.SaveSettings()
                     Me.Close()
                 Else
@@ -70,24 +70,24 @@ Public Class FormCustomFoldersSettings
     ''' Stops at the first box whose folder already has a virtual path for the active drive, so that
     ''' box keeps the focus.
     ''' </summary>
-    Private Function AreFoldersMarkedForSync() As Boolean
-        If Not Me.IsFolderMarkedForSync(Me.TextBoxMyDocs) Then
+    Private Function AreFoldersNotYetSynced() As Boolean
+        If Not Me.IsFolderNotYetSynced(Me.TextBoxMyDocs) Then
             Return False
         End If
 
-        If Not Me.IsFolderMarkedForSync(Me.TextBoxMyMusic) Then
+        If Not Me.IsFolderNotYetSynced(Me.TextBoxMyMusic) Then
             Return False
         End If
 
-        If Not Me.IsFolderMarkedForSync(Me.TextBoxMyPictures) Then
+        If Not Me.IsFolderNotYetSynced(Me.TextBoxMyPictures) Then
             Return False
         End If
 
-        If Not Me.IsFolderMarkedForSync(Me.TextBoxMyVideos) Then
+        If Not Me.IsFolderNotYetSynced(Me.TextBoxMyVideos) Then
             Return False
         End If
 
-        If Not Me.IsFolderMarkedForSync(Me.TextBoxOtherFolder) Then
+        If Not Me.IsFolderNotYetSynced(Me.TextBoxOtherFolder) Then
             Return False
         End If
 
@@ -99,7 +99,7 @@ Public Class FormCustomFoldersSettings
     ''' returns False when the lookup throws, so a database error blocks saving with the same
     ''' message.
     ''' </summary>
-    Private Function IsFolderMarkedForSync(ByRef FolderPath As FTPathTextBox) As Boolean
+    Private Function IsFolderNotYetSynced(ByRef FolderPath As FTPathTextBox) As Boolean
         Try
             Dim VPath As String
             If ActiveDrive Is Nothing Then Return True ' no drive: the folder is synced with none

@@ -105,12 +105,12 @@ Module ModuleCategories
 
                     If FieldValue.Length > 0 Then
                         ' ASCII decoding turns any byte above 127 into "?".
-                        Dim UnicodeEncoding As New System.Text.ASCIIEncoding
+                        Dim AsciiDecoder As New System.Text.ASCIIEncoding
                         Dim valueArray As Array = FieldValue
                         ' CByte throws for elements outside 0 to 255. That aborts the whole fill
                         ' and is logged.
                         Dim byteArray() As Byte = Array.ConvertAll(Of Object, Byte)(valueArray, New Converter(Of Object, Byte)(AddressOf ModuleCategories.ObjectToByte))
-                        UnicodeItem = UnicodeEncoding.GetString(byteArray)
+                        UnicodeItem = AsciiDecoder.GetString(byteArray)
                     Else
                         UnicodeItem = ""
                     End If
