@@ -29,7 +29,7 @@ Public Class ClassIconTray
 
             ' SetIcon uses the timer, so it is called only after the timer exists; Init must run
             ' before any SetIcon call.
-            SetIcon(0)
+            SetIcon(IconType.Default)
 
         Catch ex As Exception
             FTLog.Error(ex.Message)

@@ -72,12 +72,7 @@ Public Class FTApplySyncChanges
             Try
                 ' Only deletes that originate on the device may move items to Deleted Items, and
                 ' only when the setting allows it. Deletes from the PC side always pass False.
-                Dim canUseGlobalFolders As Boolean = False
-                If (SettingsFormDeletionOptions.Default.MoveToDeletedItems) Then
-                    canUseGlobalFolders = True
-                End If
-
-                ProcessDeletes(DeletesRightCollection, CollectionFromTypes.FromDevice, canUseGlobalFolders)
+                ProcessDeletes(DeletesRightCollection, CollectionFromTypes.FromDevice, SettingsFormDeletionOptions.Default.MoveToDeletedItems)
             Catch ex As Exception
                 FTLog.Error(ex.Message)
             End Try
@@ -768,7 +763,7 @@ Public Class FTApplySyncChanges
 
                 ' Every 1000 items the loop forces a collection to free the COM wrappers dropped
                 ' so far.
-                If GCCounter >= 1000 Then
+                If GCCounter >= GarbageInterval Then
                     GCCounter = 0
                     CleanMemory()
                 End If
@@ -944,7 +939,7 @@ Public Class FTApplySyncChanges
 
                 System.Threading.Thread.Sleep(0)
 
-                If GCCounter >= 1000 Then
+                If GCCounter >= GarbageInterval Then
                     GCCounter = 0
                     CleanMemory()
                 End If
@@ -1218,7 +1213,7 @@ CancellationPendingPoint:
 
                 Item = Nothing
 
-                If GCCounter >= 1000 Then
+                If GCCounter >= GarbageInterval Then
                     GCCounter = 0
                     CleanMemory()
                 End If
@@ -1441,9 +1436,8 @@ CancellationPendingPoint:
                                         tmpRDOItem1.save()
 
                                         tmpSensitivity = tmpRDOItem2.Sensitivity
-                                        ' 3 is the task type in Outlook's item types. It is the
-                                        ' only folder type whose Status is read.
-                                        If tmpFolderType = 3 Then
+                                        ' Tasks are the only folder type whose Status is read.
+                                        If tmpFolderType = rdoItemType.olTaskItem Then
                                             tmpStatus = tmpRDOItem2.Status
                                         End If
 
@@ -1457,7 +1451,7 @@ CancellationPendingPoint:
                                         tmpRDOItem2.save()
 
                                         tmpSensitivity = tmpRDOItem1.Sensitivity
-                                        If tmpFolderType = 3 Then
+                                        If tmpFolderType = rdoItemType.olTaskItem Then
                                             tmpStatus = tmpRDOItem1.Status
                                         End If
 
@@ -1547,7 +1541,7 @@ CancellationPendingPoint:
                     If CancellationPending Then Exit For
                     Me.ProgressPlus()
 
-                    If GCCounter >= 1000 Then
+                    If GCCounter >= GarbageInterval Then
                         GCCounter = 0
                         CleanMemory()
                     End If

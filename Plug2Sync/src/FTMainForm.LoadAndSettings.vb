@@ -122,7 +122,7 @@ Partial Public Class FTMainForm
                 ' if the change throws.
                 ListLoading = True
 
-                AllFolders.Items(0).Checked = mWhatISync.IsEnabled
+                AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked = mWhatISync.IsEnabled
                 ListLoading = False
                 ' Disabling and then re-enabling restarts immediate mode with the selection just
                 ' saved.
@@ -272,13 +272,13 @@ Partial Public Class FTMainForm
                 ' AllFolders rows are indexed by FTSyncDataType: 0 Outlook, 1 documents, 2
                 ' favorites, 3 pictures, 4 music, 5 videos, 6 other folders. Reordering the list
                 ' or the enum breaks this mapping.
-                .Outlook = AllFolders.Items(0).Checked
-                .MyDocuments = AllFolders.Items(1).Checked
-                .MyFavorites = AllFolders.Items(2).Checked
-                .MyMusic = AllFolders.Items(4).Checked
-                .OtherFolders = AllFolders.Items(6).Checked
-                .MyPictures = AllFolders.Items(3).Checked
-                .MyVideos = AllFolders.Items(5).Checked
+                .Outlook = AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked
+                .MyDocuments = AllFolders.Items(CInt(FTSyncDataType.sync_data_docs)).Checked
+                .MyFavorites = AllFolders.Items(CInt(FTSyncDataType.sync_data_favs)).Checked
+                .MyMusic = AllFolders.Items(CInt(FTSyncDataType.sync_data_music)).Checked
+                .OtherFolders = AllFolders.Items(CInt(FTSyncDataType.sync_data_other)).Checked
+                .MyPictures = AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked
+                .MyVideos = AllFolders.Items(CInt(FTSyncDataType.sync_data_video)).Checked
 
                 .Save()
             End With
@@ -525,7 +525,7 @@ Partial Public Class FTMainForm
             If Not IsOutlookInitialized Then
                 ' Without Outlook, index 0 is added to DisabledIndexes once; the Contains check
                 ' prevents a duplicate.
-                If Not AllFolders.DisabledIndexes.Contains(0) Then AllFolders.DisabledIndexes.Add(0)
+                If Not AllFolders.DisabledIndexes.Contains(CInt(FTSyncDataType.sync_data_outlook)) Then AllFolders.DisabledIndexes.Add(CInt(FTSyncDataType.sync_data_outlook))
             End If
 
             ListLoading = True
@@ -556,8 +556,7 @@ Partial Public Class FTMainForm
 
             DriveWatcher = New FTDriveWatcher(Me.Handle)
 
-            Dim CM As New ContextMenuStrip
-            Me.btn_netbook.ContextMenuStrip = CM
+            Me.btn_netbook.ContextMenuStrip = New ContextMenuStrip
 
             TrayIcon = New ClassIconTray
             If TrayIcon IsNot Nothing Then
@@ -589,8 +588,7 @@ Partial Public Class FTMainForm
             If IsVistaOrLater Then
                 ' This registers a restart with the /restart argument. A nonzero return is an
                 ' error code and is only logged.
-                Dim ret As Integer = RegisterApplicationRestart("/restart", 10)
-                If ret <> 0 Then
+                If RegisterApplicationRestart("/restart", 10) <> 0 Then
                     FTLog.Error("Unable to register for restart.")
                 End If
             End If

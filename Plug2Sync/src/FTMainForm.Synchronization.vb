@@ -212,8 +212,7 @@ Partial Public Class FTMainForm
             ' object at this point.
             If String.IsNullOrEmpty(SyncID) Then
                 ' Generate new ID for drive and save them into database
-                Dim id As Guid = Guid.NewGuid()
-                SyncID = id.ToString()
+                SyncID = Guid.NewGuid().ToString()
                 ActiveDrive.DrivePlug2SyncID = SyncID
             End If
 
@@ -264,15 +263,15 @@ Partial Public Class FTMainForm
             ' EnableFilesImmediateMode. FTRootFolder(5) gives six elements, because VB arrays use
             ' the upper bound.
             Dim SyncFolderList() As FTRootFolder = New FTRootFolder(5) {
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(1).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(2).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(3).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(4).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(5).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(6).Checked)
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(CInt(FTSyncDataType.sync_data_docs)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(CInt(FTSyncDataType.sync_data_favs)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(CInt(FTSyncDataType.sync_data_music)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(CInt(FTSyncDataType.sync_data_video)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(CInt(FTSyncDataType.sync_data_other)).Checked)
                     }
 
-            Dim SyncOutlook As Boolean = AllFolders.Items(0).Checked
+            Dim SyncOutlook As Boolean = AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked
             ' A checked Outlook entry is dropped when Outlook was not initialized.
             If (SyncOutlook AndAlso Not IsOutlookInitialized) Then
                 SyncOutlook = False
@@ -324,7 +323,7 @@ Partial Public Class FTMainForm
             If ImmediateOutlookSyncAgent.IsWorking Or ImmediateFileSyncAgent.IsWorking Then
                 ' Stop sync
                 ImmediateOutlookSyncAgent.StopSynchronization()
-                CType(ImmediateFileSyncAgent, System.ComponentModel.BackgroundWorker).CancelAsync()
+                ImmediateFileSyncAgent.CancelAsync()
             ElseIf MainSynchronizer.IsBusy Then
                 MainSynchronizer.StopSynchronization()
             Else
@@ -443,12 +442,12 @@ Partial Public Class FTMainForm
             ' If this folders contain modified, created or deleted files
             ' ImmediateFileSyncAgent MUST issue FileChanged event
             Dim ImmediateFolderList() As FTRootFolder = New FTRootFolder(5) {
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(1).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(2).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(3).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(4).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(5).Checked),
-                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(6).Checked)
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyDocuments, AllFolders.Items(CInt(FTSyncDataType.sync_data_docs)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Favorites, AllFolders.Items(CInt(FTSyncDataType.sync_data_favs)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyPictures, AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyMusic, AllFolders.Items(CInt(FTSyncDataType.sync_data_music)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.MyVideos, AllFolders.Items(CInt(FTSyncDataType.sync_data_video)).Checked),
+                        New FTRootFolder(FTFileSyncFolders.FTSpecialFolders.Other, AllFolders.Items(CInt(FTSyncDataType.sync_data_other)).Checked)
                     }
             ' Create deletion settings
             Dim DeleteSettings As FTDeletionSettings
@@ -522,7 +521,7 @@ Partial Public Class FTMainForm
             ' Instant Outlook data goes under Plug2Sync\Outlook at the drive root.
             Dim outlookSyncTargetFolder As String = IO.Path.Combine(ActiveDrive.DriveInfo.RootDirectory.FullName, "Plug2Sync\Outlook")
 
-            Dim SyncOutlook As Boolean = AllFolders.Items(0).Checked
+            Dim SyncOutlook As Boolean = AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked
             If (SyncOutlook AndAlso Not IsOutlookInitialized) Then
                 SyncOutlook = False
             End If

@@ -557,7 +557,7 @@ Partial Public Class FTMainForm
             TimerSwitchImmediateMode.Stop()
             ' Item 0 controls Outlook instant mode. Any checked item from index 1 on enables file
             ' instant mode, and none checked disables it. The list must hold at least one item.
-            If AllFolders.Items.Item(0).Checked Then
+            If AllFolders.Items.Item(CInt(FTSyncDataType.sync_data_outlook)).Checked Then
                 EnableOutlookImmediateMode(True)
             Else
                 DisableOutlookImmediateMode()

@@ -251,8 +251,7 @@ Public Class FTMainSync
                 FilesUpdater = Nothing
             End If
             AppChange = Nothing
-            Dim dtEnd As DateTime = Now
-            Console.WriteLine(dtEnd - startDate)
+            Console.WriteLine(Now - startDate)
             If SyncBackgroundWorker.CancellationPending Then Exit Try
             ' This is skipped on cancellation.
             SyncBackgroundWorker.ReportProgress(99)

@@ -198,7 +198,7 @@ Module FTOutlookFoldersSync
             If Not Columns Is Nothing Then
 302:            NumPropsColumns = Columns.Length - 7
 
-                ' Calendar
+                ' Contacts and distribution lists
 305:            If DefinedFolderType = 2 Or DefinedFolderType = 7 Then
                     NumPropsColumns = NumPropsColumns - 1
                 End If
@@ -227,7 +227,7 @@ Module FTOutlookFoldersSync
                         IfContinue = True
                     Else
 260:                    If TypeName(tempRowLeft(J)).ToLower = "integer" Then
-270:                        If tempRowLeft(J) = -2147221233 Then
+270:                        If tempRowLeft(J) = MAPI_E_NOT_FOUND Then
 280:                            Select Case TypeName(tempRowRight(J)).ToLower
                                     Case "string"
 290:                                    If tempRowRight(J) = String.Empty Then
@@ -245,7 +245,7 @@ Module FTOutlookFoldersSync
                             End If
                         End If
 320:                    If TypeName(tempRowRight(J)).ToLower = "integer" Then
-322:                        If tempRowRight(J) = -2147221233 Then
+322:                        If tempRowRight(J) = MAPI_E_NOT_FOUND Then
 325:                            Select Case TypeName(tempRowLeft(J)).ToLower
                                     Case "string"
 327:                                    If tempRowLeft(J) = String.Empty Then
@@ -609,12 +609,12 @@ Module FTOutlookFoldersSync
         Try
             If DefaultItemType = 2 Or DefaultItemType = 7 Then
 428:            tmpCompanyNameLeft = RowLeft
-                If tmpCompanyNameLeft = (-2147221233).ToString Then
+                If tmpCompanyNameLeft = MAPI_E_NOT_FOUND.ToString Then
                     tmpCompanyNameLeft = ""
                 End If
 
 429:            tmpCompanyNameRight = RowRight
-                If tmpCompanyNameRight = (-2147221233).ToString Then
+                If tmpCompanyNameRight = MAPI_E_NOT_FOUND.ToString Then
                     tmpCompanyNameRight = ""
                 End If
             End If
@@ -630,7 +630,7 @@ Module FTOutlookFoldersSync
 
         Try
             Sensitivity = tempRowSensitivity
-            If Sensitivity = -2147221233 Then
+            If Sensitivity = MAPI_E_NOT_FOUND Then
                 Sensitivity = 0
             End If
             If TypeName(Subject) = "Integer" Then
@@ -936,7 +936,6 @@ Module FTOutlookFoldersSync
             End If
 
         Catch ex As Exception
-            Dim ErrLine As Integer = Erl()
             FTLog.Error(ex.Message, Erl)
 
         Finally
@@ -1012,7 +1011,7 @@ Module FTOutlookFoldersSync
             Select Case Folder.DefaultItemType
                 Case 1
                     '#######################################################
-                    '   Mail
+                    '   Calendar
                     With SettingsFormSettings.Default
 140:                    ReDim Columns(10)
 150:                    ReDim SortCriterias(4)
@@ -1160,7 +1159,7 @@ Module FTOutlookFoldersSync
 
                 Case 3
                     '#######################################################
-                    '   Calendar
+                    '   Tasks
                     With SettingsFormSettings.Default
                         ReDim Columns(10)
 480:                    ReDim SortCriterias(4)
@@ -1214,7 +1213,7 @@ Module FTOutlookFoldersSync
 
                 Case 4
                     '#######################################################
-                    '   Tasks
+                    '   Journal
 635:                With SettingsFormSettings.Default
 640:                    ReDim Columns(10)
 650:                    ReDim SortCriterias(4)
@@ -1265,7 +1264,7 @@ Module FTOutlookFoldersSync
 
                 Case 5
                     '#######################################################
-                    '   Journal
+                    '   Notes
 780:                ReDim Columns(8)
 790:                ReDim SortCriterias(1)
 800:                Columns(NormalizedColumnIndexes("EntryID")) = EntryIDTag
@@ -1298,7 +1297,7 @@ Module FTOutlookFoldersSync
 
                 Case 0
                     '#######################################################
-                    '   Notes
+                    '   Mail
                     With SettingsFormSettings.Default
 880:                    ReDim Columns(10)
 890:                    ReDim SortCriterias(4)

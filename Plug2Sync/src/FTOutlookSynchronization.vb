@@ -720,7 +720,7 @@ Imports JaldaRel.OutlookFilters
                 Else
                     ' With no stored pair and no path match, the folder is created in Store2 at
                     ' the source's path with the source's folder type.
-                    DestinationFolder = CreateFolder(Store2, Store1, CType(SourceFolder, RDOFolder2).FolderPath, GetRdoFolderTypeFromItemType(SourceFolder.DefaultMessageClass))
+                    DestinationFolder = CreateFolder(Store2, Store1, SourceFolder.FolderPath, GetRdoFolderTypeFromItemType(SourceFolder.DefaultMessageClass))
 
                     If (GetRdoFolderTypeFromItemType(DestinationFolder.DefaultMessageClass) <> GetRdoFolderTypeFromItemType(SourceFolder.DefaultMessageClass)) Then
                         '.. types of folders do not equal

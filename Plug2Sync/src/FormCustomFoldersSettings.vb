@@ -41,7 +41,7 @@ Public Class FormCustomFoldersSettings
 
         For i As Integer = FTFileSyncFolders.FTSpecialFoldersNames.GetLowerBound(0) To FTFileSyncFolders.FTSpecialFoldersNames.GetUpperBound(0)
             ' This relies on the enum values matching the name array's indices.
-            SpecFolder = CType(CObj(i), FTFileSyncFolders.FTSpecialFolders)
+            SpecFolder = CType(i, FTFileSyncFolders.FTSpecialFolders)
 
             ' The first name in array order that starts the text wins. A shorter name listed
             ' earlier therefore takes precedence over a longer one that begins the same way.

@@ -42,7 +42,7 @@ Public Class FormMyDocumentsFilters
         Try
             Me.Text = GetString(Me.Name, "FormCaption")
             'Enumerate all controls in the form and change texts in caption; children in sub-children
-            EnumSubControls(CType(Me, Control))
+            EnumSubControls(Me)
         Catch ex As System.Exception
             FTLog.Error(ex.Message)
             ' Load catches this and still loads the settings and the caption.

@@ -45,8 +45,7 @@ Public Class FormSettings
 
         Try
 
-            ' This holds the shared settings read back at 1189 to 1222 and written by
-            ' SaveSettings.
+            ' This holds the shared settings that SaveSettings writes.
             With SettingsFormSettings.Default
 
                 'in case update manually is CHECKED - all other options has to be off
@@ -138,9 +137,7 @@ Public Class FormSettings
                     ' The inner Try means a drive that cannot be read only leaves the combo empty
                     ' and does not abort FillSettings. The combo holds a single entry.
                     If ActiveDrive IsNot Nothing Then
-                        Dim DriveName As String
-                        DriveName = ModuleGetStrings.GetString("FTMainForm", "DriveExtension")
-                        ComboBoxDrives.Items.Add(ActiveDrive.GetVolumeName(DriveName))
+                        ComboBoxDrives.Items.Add(ActiveDrive.GetVolumeName(ModuleGetStrings.GetString("FTMainForm", "DriveExtension")))
                         ComboBoxDrives.SelectedIndex = 0
                     End If
                 Catch

@@ -1796,7 +1796,7 @@ Public Class FormSyncFolderList
     Private Function GetSpecialFolder(ByVal folder As Integer) As String
 
         Dim RetPath As String = String.Empty
-        If folder = 113 Then
+        If folder = JaldaRel.Utils.AdditionalSpecialFolders.MyVideo Then
             RetPath = JaldaRel.Utils.FTEnviroment.GetFolderPath(JaldaRel.Utils.AdditionalSpecialFolders.MyVideo)
         Else
             RetPath = System.Environment.GetFolderPath(CType(folder, System.Environment.SpecialFolder))

@@ -97,17 +97,17 @@ Module ModuleMains
     ''' </summary>
     Public Function ItemTypeToFolderType(ByVal ItemType As Long) As Long
         If ItemType = 0 Then
-            Return 6 'olFolderInbox
+            Return Redemption.rdoDefaultFolders.olFolderInbox
         ElseIf ItemType = 1 Then
-            Return 9 'olFolderCalendar
+            Return Redemption.rdoDefaultFolders.olFolderCalendar
         ElseIf ItemType = 2 Then
-            Return 10 'olFolderContacts
+            Return Redemption.rdoDefaultFolders.olFolderContacts
         ElseIf ItemType = 3 Then
-            Return 13 'olFolderTasks
+            Return Redemption.rdoDefaultFolders.olFolderTasks
         ElseIf ItemType = 4 Then
-            Return 11 'olFolderJournal
+            Return Redemption.rdoDefaultFolders.olFolderJournal
         ElseIf ItemType = 5 Then
-            Return 12 'olFolderNotes
+            Return Redemption.rdoDefaultFolders.olFolderNotes
         End If
 
         Return 0
@@ -153,15 +153,15 @@ Module ModuleMains
     Public Function GetSettings(ByVal DefItemType As Integer)
         Try
             Select Case DefItemType
-                Case 1
+                Case FTOutlookDataType.outlook_items_calendar
                     Return SettingsCalendarFilter.Default
-                Case 2
+                Case FTOutlookDataType.outlook_items_contacts
                     Return SettingsContactFilter.Default
-                Case 3
+                Case FTOutlookDataType.outlook_items_tasks
                     Return SettingsTaskFilter.Default
-                Case 4
+                Case FTOutlookDataType.outlook_items_journal
                     Return SettingsJournalFilter.Default
-                Case 0
+                Case FTOutlookDataType.outlook_items_mail
                     Return SettingsEmailFilter.Default
                 Case Else
                     Return SettingsUniversalFilter.Default
@@ -599,9 +599,7 @@ Module ModuleMains
 
             If _Assembly Is Nothing Then _Assembly = Assembly.GetExecutingAssembly()
 
-            Dim _Version As Version = _Assembly.GetName().Version
-
-            Return _Version.ToString()
+            Return _Assembly.GetName().Version.ToString()
 
         End Get
 
@@ -615,31 +613,31 @@ Module ModuleMains
     Public Function GetFilterSettings(ByVal DefaultItemType As Integer)
         Try
             Select Case DefaultItemType
-                Case 1
+                Case FTOutlookDataType.outlook_items_calendar
                     Dim FilterSettings As FTAppointmentsFilter = Nothing
                     With SettingsCalendarFilter.Default
                         FilterSettings = New FTAppointmentsFilter(.ExcludePrivateItems, .ExcludeOldItems, .ExludedItemsMonthCount, .ExludeCategories, .ExcludedCategories)
                     End With
                     Return FilterSettings
-                Case 2
+                Case FTOutlookDataType.outlook_items_contacts
                     Dim FilterSettings As FTContactsFilter = Nothing
                     With SettingsContactFilter.Default
                         FilterSettings = New FTContactsFilter(.ExcludePrivateItems, .ExludeCategories, .ExcludedCategories)
                     End With
                     Return FilterSettings
-                Case 3
+                Case FTOutlookDataType.outlook_items_tasks
                     Dim FilterSettings As FTTasksFilter = Nothing
                     With SettingsTaskFilter.Default
                         FilterSettings = New FTTasksFilter(.ExcludePrivateItems, .ExcludeCompleted, .ExludeCategories, .ExcludedCategories)
                     End With
                     Return FilterSettings
-                Case 4
+                Case FTOutlookDataType.outlook_items_journal
                     Dim FilterSettings As FTJournalFilter = Nothing
                     With SettingsJournalFilter.Default
                         FilterSettings = New FTJournalFilter(.ExcludePrivateItems, .ExcludeOldItems, .ExludedItemsMonthCount, .ExludeCategories, .ExcludedCategories)
                     End With
                     Return FilterSettings
-                Case 0
+                Case FTOutlookDataType.outlook_items_mail
                     Dim FilterSettings As FTMailsFilter = Nothing
 
                     With SettingsEmailFilter.Default

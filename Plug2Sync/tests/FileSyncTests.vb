@@ -224,7 +224,7 @@ Public Class FileSyncTests
         Try
             ' The drive is chosen from the drive menu, as the user does
             DriveMenuItem(form, Drive.Root).PerformClick()
-            For i As Integer = 0 To 6
+            For i As Integer = 0 To FTSyncDataType.sync_data_other
                 form.AllFolders.Items(i).Checked = (i = FTSyncDataType.sync_data_pics OrElse i = FTSyncDataType.sync_data_music)
             Next
             SyncNow(form)

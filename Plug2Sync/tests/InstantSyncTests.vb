@@ -13,7 +13,7 @@ Public Class InstantSyncTests
     ''' The main window on the test drive with only the given rows ticked and instant mode on in the
     ''' options, after the Sync Now that makes the partnership.
     ''' </summary>
-    Private Function StartInstant(ByVal drive As TestDrive, ByVal row As Integer) As FTMainForm
+    Private Function StartInstant(ByVal drive As TestDrive, ByVal row As FTSyncDataType) As FTMainForm
         SettingsFormSettings.Default.UpdateInstantly = True
         Dim form As FTMainForm = StartProgram()
         WaitForDrive(form, drive)
@@ -51,7 +51,7 @@ Public Class InstantSyncTests
         Dim pictures As String = FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures)
         Directory.CreateDirectory(pictures)
         Using drive As New TestDrive()
-            Dim form As FTMainForm = StartInstant(drive, 3)
+            Dim form As FTMainForm = StartInstant(drive, FTSyncDataType.sync_data_pics)
             Try
                 Dim name As String = "instant-" & Guid.NewGuid().ToString("N") & ".txt"
                 Dim onPc As String = Path.Combine(pictures, name)
@@ -74,7 +74,7 @@ Public Class InstantSyncTests
     <Fact>
     Public Sub AnItemAddedToTheProfileReachesTheDrivePstAndOneDeletedThereGoesFromIt()
         Using drive As New TestDrive()
-            Dim form As FTMainForm = StartInstant(drive, 0)
+            Dim form As FTMainForm = StartInstant(drive, FTSyncDataType.sync_data_outlook)
             Dim profile As New RDOSession
             Dim drivePst As New RDOSession
             Try

@@ -111,7 +111,7 @@ Public Class WhatISyncTests
         Dim types As FTFileSyncFolders.FTSpecialFolders() = {FTFileSyncFolders.FTSpecialFolders.MyDocuments, FTFileSyncFolders.FTSpecialFolders.Favorites, FTFileSyncFolders.FTSpecialFolders.MyPictures, FTFileSyncFolders.FTSpecialFolders.MyMusic, FTFileSyncFolders.FTSpecialFolders.MyVideos, FTFileSyncFolders.FTSpecialFolders.Other}
         Dim folders As FTRootFolder() = rows.Select(Function(r, i) New FTRootFolder(types(i), Main.AllFolders.Items(CInt(r)).Checked)).ToArray()
         Dim custom As New FTCustomFolders("not_set", SettingsFormCustomFolders.Default.MyDocsPath, SettingsFormCustomFolders.Default.MyMusicPath, SettingsFormCustomFolders.Default.MyPicsPath, SettingsFormCustomFolders.Default.MyVideosPath, SettingsFormCustomFolders.Default.MyOtherFoldersPath)
-        RunSync(Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(0).Checked, custom, True)
+        RunSync(Drive.Root, Drive.Drive.DrivePlug2SyncID, folders, Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked, custom, True)
     End Sub
 
     <Fact>
@@ -121,8 +121,8 @@ Public Class WhatISyncTests
         Directory.CreateDirectory(Path.Combine(pictures, "Private"))
         File.WriteAllText(Path.Combine(pictures, "Trip", "beach.jpg"), "sea")
         File.WriteAllText(Path.Combine(pictures, "Private", "me.jpg"), "me")
-        Main.AllFolders.Items(0).Checked = False
-        Main.AllFolders.Items(1).Checked = False
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked = False
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_docs)).Checked = False
         Dim filters As SettingsFileFilters = SettingsFileFilters.Default
         filters.MyPicsSkipLargeFiles = True
         filters.Save()
@@ -183,7 +183,7 @@ Public Class WhatISyncTests
             item.Subject = f.Name & " item"
             item.Save()
         Next
-        For row As Integer = 1 To 6
+        For row As Integer = FTSyncDataType.sync_data_docs To FTSyncDataType.sync_data_other
             Main.AllFolders.Items(row).Checked = False
         Next
         ClickWhatISync(Of FormSyncOutlookList)(FTSyncDataType.sync_data_outlook,
@@ -194,7 +194,7 @@ Public Class WhatISyncTests
                 PressOK(dialog)
             End Sub)
 
-        Assert.True(Main.AllFolders.Items(0).Checked)
+        Assert.True(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked)
         Dim records As List(Of String) = DriveRows("SELECT EntryID, IsIgnored FROM tblIgnoredOutlookFolders")
         Assert.Contains(notes.EntryID & "|1", records)
         Assert.Contains(calendar.EntryID & "|0", records)
@@ -211,7 +211,7 @@ Public Class WhatISyncTests
                 Next
                 PressOK(dialog)
             End Sub)
-        Assert.False(Main.AllFolders.Items(0).Checked)
+        Assert.False(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked)
     End Sub
 
     <Fact>
