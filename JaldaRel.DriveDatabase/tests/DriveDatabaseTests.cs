@@ -104,8 +104,8 @@ namespace JaldaRel.DriveDatabase.Tests
                 Assert.True(folders["0002"].IsIgnored);
 
                 // A pair with a single folder of its own keeps it rather than taking its partners' folders
-                int other = db.AddStorePair("PCSTORE", "OTHERSTORE", "");
-                db.AddIgnoredFolder("0003", "\\\\Personal\\Drafts", true, other);
+                int otherSyncID = db.AddStorePair("PCSTORE", "OTHERSTORE", "");
+                db.AddIgnoredFolder("0003", "\\\\Personal\\Drafts", true, otherSyncID);
                 folders = db.GetIgnoredFolders("PCSTORE", "OTHERSTORE", out partners);
                 Assert.Equal(new[] { "0003" }, folders.Keys);
                 Assert.False(partners);

@@ -11,7 +11,7 @@ namespace JaldaRel.Helpers.Tests
 {
     public class OutlookProviderTests
     {
-        private const int Subject = 0x0E1D001F;
+        private const int NormalizedSubject = 0x0E1D001F;
 
         private static RDOStore NewStore()
         {
@@ -35,8 +35,8 @@ namespace JaldaRel.Helpers.Tests
         {
             MAPITable table = folder.Items.MAPITable;
             FTOutlookProvider.ApplyFilter(table.Filter, folder, filter);
-            table.Columns = new int[] { Subject };
-            table.Sort(new int[] { Subject }, new bool[] { false });
+            table.Columns = new int[] { NormalizedSubject };
+            table.Sort(new int[] { NormalizedSubject }, new bool[] { false });
             table.GoToFirst();
             List<string> subjects = new List<string>();
             for (Array row = table.GetRow(); row != null; row = table.GetRow())

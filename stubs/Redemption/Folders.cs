@@ -64,9 +64,9 @@ namespace Redemption
             get
             {
                 string path = "";
-                for (var f = Rec; f.Id != data.S.IpmRootId && f.ParentId != null; f = data.Folder(f.ParentId))
+                for (var f = Rec; f.Id != data.Contents.IpmRootId && f.ParentId != null; f = data.Folder(f.ParentId))
                     path = "\\" + Escape(f.Name) + path;
-                return "\\\\" + Escape(data.S.Name) + path;
+                return "\\\\" + Escape(data.Contents.Name) + path;
             }
         }
 
@@ -83,10 +83,10 @@ namespace Redemption
             data.Change(ev =>
             {
                 var f = Rec;
-                foreach (var sub in data.S.Folders.Keys.Where(k => data.IsInside(k, id)).ToList())
+                foreach (var sub in data.Contents.Folders.Keys.Where(k => data.IsInside(k, id)).ToList())
                 {
-                    foreach (var i in data.S.Items.Values.Where(i => i.FolderId == sub).ToList()) data.S.Items.Remove(i.Id);
-                    data.S.Folders.Remove(sub);
+                    foreach (var i in data.Contents.Items.Values.Where(i => i.FolderId == sub).ToList()) data.Contents.Items.Remove(i.Id);
+                    data.Contents.Folders.Remove(sub);
                 }
                 data.Notify(ev, "FolderDeleted", id);
                 return 0;
@@ -191,7 +191,7 @@ namespace Redemption
 
         List<ItemRec> Recs()
         {
-            lock (store.Data) return store.Data.S.Items.Values.Where(i => i.FolderId == folderId && i.Hidden == hidden).OrderBy(i => i.Id, StringComparer.Ordinal).ToList();
+            lock (store.Data) return store.Data.Contents.Items.Values.Where(i => i.FolderId == folderId && i.Hidden == hidden).OrderBy(i => i.Id, StringComparer.Ordinal).ToList();
         }
 
         public int Count { get { return Recs().Count; } }
@@ -274,7 +274,7 @@ namespace Redemption
             foreach (var kv in props)
             {
                 string name = kv.Key >= 0x8000 && t.data != data ? data.NameOf(kv.Key) : null;
-                t.props[name == null ? kv.Key : t.data.IdOfName(name)] = kv.Value is Array a ? (object)a.Clone() : kv.Value;
+                t.props[name == null ? kv.Key : t.data.IdOfName(name)] = kv.Value is Array a ? a.Clone() : kv.Value;
             }
         }
 
@@ -285,10 +285,10 @@ namespace Redemption
             data.Change(ev =>
             {
                 ItemRec r;
-                if (!data.S.Items.TryGetValue(id, out r))
+                if (!data.Contents.Items.TryGetValue(id, out r))
                 {
                     data.Folder(folderId);
-                    data.S.Items[id] = r = new ItemRec { Id = id, FolderId = folderId, Hidden = hidden };
+                    data.Contents.Items[id] = r = new ItemRec { Id = id, FolderId = folderId, Hidden = hidden };
                     data.Notify(ev, "MessageCreated", id);
                 }
                 else data.Notify(ev, "MessageModified", id);
@@ -305,9 +305,9 @@ namespace Redemption
             data.Change(ev =>
             {
                 ItemRec r;
-                if (!data.S.Items.TryGetValue(id, out r)) throw StoreData.Error(StoreData.NotFound, "The message was not found: " + id);
+                if (!data.Contents.Items.TryGetValue(id, out r)) throw StoreData.Error(StoreData.NotFound, "The message was not found: " + id);
                 string deleted;
-                if (Convert.ToInt32(flags ?? 0) == 1 && data.S.Defaults.TryGetValue(3, out deleted) && r.FolderId != deleted)
+                if (Convert.ToInt32(flags ?? 0) == 1 && data.Contents.Defaults.TryGetValue((int)rdoDefaultFolders.olFolderDeletedItems, out deleted) && r.FolderId != deleted)
                 {
                     string old = r.FolderId;
                     r.FolderId = deleted;
@@ -315,7 +315,7 @@ namespace Redemption
                 }
                 else
                 {
-                    data.S.Items.Remove(id);
+                    data.Contents.Items.Remove(id);
                     data.Notify(ev, "MessageDeleted", id, r.FolderId);
                 }
                 return 0;

@@ -38,9 +38,9 @@ namespace Redemption
             if (string.IsNullOrEmpty(dir))
                 dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Outlook");
             Directory.CreateDirectory(dir);
-            string def = Path.Combine(dir, DefaultStoreFile);
+            string defaultStorePath = Path.Combine(dir, DefaultStoreFile);
             stores.Clear();
-            stores.Add(new RDOPstStore(this, StoreData.Open(def, "Outlook", true), def));
+            stores.Add(new RDOPstStore(this, StoreData.Open(defaultStorePath, "Outlook", true), defaultStorePath));
             foreach (var f in Directory.GetFiles(dir, "*.pst").Where(f => Path.GetFileName(f) != DefaultStoreFile).OrderBy(f => f, StringComparer.Ordinal))
                 stores.Add(new RDOPstStore(this, StoreData.Open(f, null, false), f));
             LoggedOn = true;
@@ -111,18 +111,18 @@ namespace Redemption
         internal RDOStore(RDOSession session, StoreData data) { this.session = session; Data = data; }
 
         public string EntryID { get { return Data.StoreEntryID; } }
-        public string Name { get { return Data.S.Name; } }
+        public string Name { get { return Data.Contents.Name; } }
         public bool Default { get { return session.LoggedOn && session.Stores.DefaultStore.Data == Data; } }
         public TxStoreKind StoreKind { get { return TxStoreKind.skPstUnicode; } }
         public RDOSession Session { get { return session; } }
-        public RDOFolder RootFolder { get { return new RDOFolder2(this, Data.S.RootId); } }
-        public RDOFolder IPMRootFolder { get { return new RDOFolder2(this, Data.S.IpmRootId); } }
+        public RDOFolder RootFolder { get { return new RDOFolder2(this, Data.Contents.RootId); } }
+        public RDOFolder IPMRootFolder { get { return new RDOFolder2(this, Data.Contents.IpmRootId); } }
 
         public RDOFolder GetDefaultFolder(rdoDefaultFolders folderType)
         {
             Data.Touch();
             string id;
-            if (!Data.S.Defaults.TryGetValue((int)folderType, out id)) throw StoreData.Error(StoreData.NotFound, "The store has no default folder " + folderType);
+            if (!Data.Contents.Defaults.TryGetValue((int)folderType, out id)) throw StoreData.Error(StoreData.NotFound, "The store has no default folder " + folderType);
             return new RDOFolder2(this, id);
         }
 
@@ -139,7 +139,7 @@ namespace Redemption
             lock (Data)
             {
                 ItemRec r;
-                if (entryID == null || !Data.S.Items.TryGetValue(entryID, out r)) throw StoreData.Error(StoreData.NotFound, "The message was not found: " + entryID);
+                if (entryID == null || !Data.Contents.Items.TryGetValue(entryID, out r)) throw StoreData.Error(StoreData.NotFound, "The message was not found: " + entryID);
                 return new RDOMail(this, r.Id, r.FolderId, r.Hidden, new Dictionary<int, object>(r.Props), true);
             }
         }

@@ -58,7 +58,7 @@ namespace Redemption
         static long lastTicks;
 
         public readonly string Path;
-        public StoreContents S;
+        public StoreContents Contents;
         long stampTime = -1, stampLength = -1;
         Timer poller;
 
@@ -83,7 +83,7 @@ namespace Redemption
                 d = new StoreData(path);
                 lock (d)
                 {
-                    if (File.Exists(path)) { d.S = Read(path); d.TakeStamp(path); }
+                    if (File.Exists(path)) { d.Contents = Read(path); d.TakeStamp(path); }
                     else d.Create(string.IsNullOrEmpty(displayName) ? System.IO.Path.GetFileNameWithoutExtension(path) : displayName, profileStore);
                 }
                 open[key] = d;
@@ -93,24 +93,24 @@ namespace Redemption
 
         void Create(string name, bool profileStore)
         {
-            S = new StoreContents { Guid = System.Guid.NewGuid().ToString("N").ToUpperInvariant(), Name = name };
-            S.RootId = AddFolder(null, "", null).Id;
-            S.IpmRootId = AddFolder(S.RootId, "Top of Personal Folders", null).Id;
-            S.Defaults[3] = AddFolder(S.IpmRootId, "Deleted Items", "IPF.Note").Id;
+            Contents = new StoreContents { Guid = System.Guid.NewGuid().ToString("N").ToUpperInvariant(), Name = name };
+            Contents.RootId = AddFolder(null, "", null).Id;
+            Contents.IpmRootId = AddFolder(Contents.RootId, "Top of Personal Folders", null).Id;
+            Contents.Defaults[(int)rdoDefaultFolders.olFolderDeletedItems] = AddFolder(Contents.IpmRootId, "Deleted Items", "IPF.Note").Id;
             if (profileStore)
             {
-                S.Defaults[6] = AddFolder(S.IpmRootId, "Inbox", "IPF.Note").Id;
-                S.Defaults[5] = AddFolder(S.IpmRootId, "Sent Items", "IPF.Note").Id;
-                S.Defaults[9] = AddFolder(S.IpmRootId, "Calendar", "IPF.Appointment").Id;
-                S.Defaults[10] = AddFolder(S.IpmRootId, "Contacts", "IPF.Contact").Id;
-                S.Defaults[13] = AddFolder(S.IpmRootId, "Tasks", "IPF.Task").Id;
-                S.Defaults[11] = AddFolder(S.IpmRootId, "Journal", "IPF.Journal").Id;
-                S.Defaults[12] = AddFolder(S.IpmRootId, "Notes", "IPF.StickyNote").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderInbox] = AddFolder(Contents.IpmRootId, "Inbox", "IPF.Note").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderSentMail] = AddFolder(Contents.IpmRootId, "Sent Items", "IPF.Note").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderCalendar] = AddFolder(Contents.IpmRootId, "Calendar", "IPF.Appointment").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderContacts] = AddFolder(Contents.IpmRootId, "Contacts", "IPF.Contact").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderTasks] = AddFolder(Contents.IpmRootId, "Tasks", "IPF.Task").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderJournal] = AddFolder(Contents.IpmRootId, "Journal", "IPF.Journal").Id;
+                Contents.Defaults[(int)rdoDefaultFolders.olFolderNotes] = AddFolder(Contents.IpmRootId, "Notes", "IPF.StickyNote").Id;
             }
             Write();
         }
 
-        public string StoreEntryID { get { return S.Guid + new string('0', 16); } }
+        public string StoreEntryID { get { return Contents.Guid + new string('0', 16); } }
 
         /// <summary>A new EntryID: the store's GUID and a creation time stamp, unique and in creation order.</summary>
         public string NewId()
@@ -118,13 +118,13 @@ namespace Redemption
             long t = DateTime.UtcNow.Ticks, last;
             do { last = Interlocked.Read(ref lastTicks); if (t <= last) t = last + 1; }
             while (Interlocked.CompareExchange(ref lastTicks, t, last) != last);
-            return S.Guid + t.ToString("X16");
+            return Contents.Guid + t.ToString("X16");
         }
 
         public FolderRec AddFolder(string parentId, string name, string containerClass)
         {
             var f = new FolderRec { Id = NewId(), ParentId = parentId, Name = name, ContainerClass = containerClass };
-            S.Folders[f.Id] = f;
+            Contents.Folders[f.Id] = f;
             return f;
         }
 
@@ -133,13 +133,13 @@ namespace Redemption
         public FolderRec Folder(string id)
         {
             FolderRec f;
-            if (id == null || !S.Folders.TryGetValue(id, out f)) throw Error(NotFound, "The folder was not found: " + id);
+            if (id == null || !Contents.Folders.TryGetValue(id, out f)) throw Error(NotFound, "The folder was not found: " + id);
             return f;
         }
 
         public IEnumerable<FolderRec> Children(string id)
         {
-            return S.Folders.Values.Where(f => f.ParentId == id).OrderBy(f => f.Id, StringComparer.Ordinal);
+            return Contents.Folders.Values.Where(f => f.ParentId == id).OrderBy(f => f.Id, StringComparer.Ordinal);
         }
 
         public FolderRec Child(string parentId, string name)
@@ -149,7 +149,7 @@ namespace Redemption
 
         public bool IsInside(string id, string ancestorId)
         {
-            for (FolderRec f; id != null && S.Folders.TryGetValue(id, out f); id = f.ParentId)
+            for (FolderRec f; id != null && Contents.Folders.TryGetValue(id, out f); id = f.ParentId)
                 if (id == ancestorId) return true;
             return false;
         }
@@ -158,18 +158,18 @@ namespace Redemption
         public int NamedId(string guid, object name)
         {
             string key = (guid ?? "").Trim('{', '}').ToUpperInvariant() + (name is string ? "$" + name : "#" + Convert.ToInt32(name));
-            int i = S.Names.IndexOf(key);
+            int i = Contents.Names.IndexOf(key);
             if (i < 0)
                 i = Change(ev =>
                 {
-                    int j = S.Names.IndexOf(key);
-                    if (j < 0) { S.Names.Add(key); j = S.Names.Count - 1; }
+                    int j = Contents.Names.IndexOf(key);
+                    if (j < 0) { Contents.Names.Add(key); j = Contents.Names.Count - 1; }
                     return j;
                 });
             return 0x8000 + i;
         }
 
-        public string NameOf(int propId) { return propId >= 0x8000 && propId - 0x8000 < S.Names.Count ? S.Names[propId - 0x8000] : null; }
+        public string NameOf(int propId) { return propId >= 0x8000 && propId - 0x8000 < Contents.Names.Count ? Contents.Names[propId - 0x8000] : null; }
 
         public int IdOfName(string key)
         {
@@ -184,32 +184,32 @@ namespace Redemption
         {
             var fi = new FileInfo(Path);
             if (!fi.Exists || (fi.LastWriteTimeUtc.Ticks == stampTime && fi.Length == stampLength)) return;
-            StoreContents n;
-            try { n = Read(Path); } catch (IOException) { return; }
+            StoreContents reloaded;
+            try { reloaded = Read(Path); } catch (IOException) { return; }
             stampTime = fi.LastWriteTimeUtc.Ticks; stampLength = fi.Length;
-            var o = S;
-            S = n;
-            foreach (var f in n.Folders.Values)
+            var previous = Contents;
+            Contents = reloaded;
+            foreach (var f in reloaded.Folders.Values)
             {
-                FolderRec of;
+                FolderRec oldFolder;
                 string id = f.Id;
-                if (!o.Folders.TryGetValue(id, out of)) ev.Add(() => OnFolderCreated?.Invoke(id));
-                else if (of.ParentId != f.ParentId) { string a = of.ParentId, b = f.ParentId; ev.Add(() => OnFolderMovedEx?.Invoke(id, a, b)); }
-                else if (of.Name != f.Name || of.ContainerClass != f.ContainerClass) ev.Add(() => OnFolderModified?.Invoke(id));
+                if (!previous.Folders.TryGetValue(id, out oldFolder)) ev.Add(() => OnFolderCreated?.Invoke(id));
+                else if (oldFolder.ParentId != f.ParentId) { string a = oldFolder.ParentId, b = f.ParentId; ev.Add(() => OnFolderMovedEx?.Invoke(id, a, b)); }
+                else if (oldFolder.Name != f.Name || oldFolder.ContainerClass != f.ContainerClass) ev.Add(() => OnFolderModified?.Invoke(id));
             }
-            foreach (var id in o.Folders.Keys.Where(k => !n.Folders.ContainsKey(k)).ToList())
+            foreach (var id in previous.Folders.Keys.Where(k => !reloaded.Folders.ContainsKey(k)).ToList())
                 ev.Add(() => OnFolderDeleted?.Invoke(id));
-            foreach (var i in n.Items.Values)
+            foreach (var i in reloaded.Items.Values)
             {
-                ItemRec oi;
+                ItemRec oldItem;
                 string id = i.Id;
-                if (!o.Items.TryGetValue(id, out oi)) ev.Add(() => OnMessageCreated?.Invoke(id));
-                else if (oi.FolderId != i.FolderId) { string a = oi.FolderId, b = i.FolderId; ev.Add(() => OnMessageMovedEx?.Invoke(id, a, b)); }
-                else if (!SameProps(oi.Props, i.Props)) ev.Add(() => OnMessageModified?.Invoke(id));
+                if (!previous.Items.TryGetValue(id, out oldItem)) ev.Add(() => OnMessageCreated?.Invoke(id));
+                else if (oldItem.FolderId != i.FolderId) { string a = oldItem.FolderId, b = i.FolderId; ev.Add(() => OnMessageMovedEx?.Invoke(id, a, b)); }
+                else if (!SameProps(oldItem.Props, i.Props)) ev.Add(() => OnMessageModified?.Invoke(id));
             }
-            foreach (var oi in o.Items.Values.Where(x => !n.Items.ContainsKey(x.Id)).ToList())
+            foreach (var oldItem in previous.Items.Values.Where(x => !reloaded.Items.ContainsKey(x.Id)).ToList())
             {
-                string id = oi.Id, p = oi.FolderId;
+                string id = oldItem.Id, p = oldItem.FolderId;
                 ev.Add(() => OnMessageDeletedEx?.Invoke(id, p));
             }
         }
@@ -294,18 +294,18 @@ namespace Redemption
             string tmp = Path + "." + System.Diagnostics.Process.GetCurrentProcess().Id + ".tmp";
             using (var w = new BinaryWriter(File.Create(tmp)))
             {
-                w.Write(Magic); w.Write(S.Guid); w.Write(S.Name); w.Write(S.RootId); w.Write(S.IpmRootId);
-                w.Write(S.Defaults.Count);
-                foreach (var kv in S.Defaults) { w.Write(kv.Key); w.Write(kv.Value); }
-                w.Write(S.Names.Count);
-                foreach (var n in S.Names) w.Write(n);
-                w.Write(S.Folders.Count);
-                foreach (var f in S.Folders.Values)
+                w.Write(Magic); w.Write(Contents.Guid); w.Write(Contents.Name); w.Write(Contents.RootId); w.Write(Contents.IpmRootId);
+                w.Write(Contents.Defaults.Count);
+                foreach (var kv in Contents.Defaults) { w.Write(kv.Key); w.Write(kv.Value); }
+                w.Write(Contents.Names.Count);
+                foreach (var n in Contents.Names) w.Write(n);
+                w.Write(Contents.Folders.Count);
+                foreach (var f in Contents.Folders.Values)
                 {
                     w.Write(f.Id); WriteValue(w, f.ParentId); w.Write(f.Name); WriteValue(w, f.ContainerClass);
                 }
-                w.Write(S.Items.Count);
-                foreach (var i in S.Items.Values)
+                w.Write(Contents.Items.Count);
+                foreach (var i in Contents.Items.Values)
                 {
                     w.Write(i.Id); w.Write(i.FolderId); w.Write(i.Hidden); w.Write(i.Props.Count);
                     foreach (var p in i.Props) { w.Write(p.Key); WriteValue(w, p.Value); }

@@ -97,7 +97,6 @@ namespace Redemption
             public Row(object key, Func<int, object> get) { Key = key; Get = get; }
         }
 
-        const int NotFound = -2147221233;
         readonly Func<IEnumerable<Row>> source;
         readonly StoreData data;
         int[] sortTags = new int[0];
@@ -128,7 +127,7 @@ namespace Redemption
             if (rows == null) rows = Ordered();
             if (pos >= rows.Count) return null;
             var r = rows[pos++];
-            return (Columns ?? new[] { 0x0FFF0102 }).Select(c => r.Get(c) ?? NotFound).ToArray();
+            return (Columns ?? new[] { 0x0FFF0102 }).Select(c => r.Get(c) ?? StoreData.NotFound).ToArray();
         }
 
         internal List<Row> Ordered()

@@ -35,9 +35,9 @@ namespace JaldaRel.Utils.DriveMonitor
         {
             DriveInfo = driveInfo;
             DriveLetter = GetDriveLetter(driveInfo);
-            var m = Entry(Mounts(), DriveLetter);
+            var mount = Entry(Mounts(), DriveLetter);
             // A loop-mounted image stands in for a USB drive on this host.
-            IsUsb = m != null && (m[0].StartsWith("/dev/loop") || SysPath(m[0]).Contains("/usb"));
+            IsUsb = mount != null && (mount[0].StartsWith("/dev/loop") || SysPath(mount[0]).Contains("/usb"));
             try { if (File.Exists(IdFile)) id = File.ReadAllText(IdFile).Trim(); } catch (Exception ex) { FTLog.Error(ex.Message); }
             DriveCachedStatus = DriveStatus;
         }
@@ -91,9 +91,9 @@ namespace JaldaRel.Utils.DriveMonitor
 
         internal static FTDriveReadinessStatus Status(DriveInfo driveInfo, string[][] mounts)
         {
-            var m = Entry(mounts, GetDriveLetter(driveInfo));
-            return m == null ? FTDriveReadinessStatus.NotPresent : !driveInfo.IsReady ? FTDriveReadinessStatus.device_drive_connected
-                : m[3].Split(',').Contains("ro") ? FTDriveReadinessStatus.device_drive_readonly : FTDriveReadinessStatus.ReadyWritable;
+            var mount = Entry(mounts, GetDriveLetter(driveInfo));
+            return mount == null ? FTDriveReadinessStatus.NotPresent : !driveInfo.IsReady ? FTDriveReadinessStatus.device_drive_connected
+                : mount[3].Split(',').Contains("ro") ? FTDriveReadinessStatus.device_drive_readonly : FTDriveReadinessStatus.ReadyWritable;
         }
 
         /// <summary>The drives mounted now, by root, with their status.</summary>
