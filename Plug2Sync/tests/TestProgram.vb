@@ -55,9 +55,9 @@ Public Module TestProgram
     Public Function RunSync(ByVal drive As String, ByVal driveID As String, ByVal folders() As JaldaRel.FileSyncCommon.FTRootFolder, ByVal outlook As Boolean, ByVal custom As JaldaRel.FileSyncCommon.FTCustomFolders, ByVal trial As Boolean, Optional ByRef filesDeleted As Boolean = False) As FTMainSync.FTSyncStatus
         Dim sync As New FTMainSync, status As FTMainSync.FTSyncStatus = FTMainSync.FTSyncStatus.SyncFailed, deleted As Boolean
         Using done As New ManualResetEvent(False)
-            AddHandler sync.SyncComplete, Sub(s, immediate, d)
-                                              status = s
-                                              deleted = d
+            AddHandler sync.SyncComplete, Sub(syncStatus, immediate, filesWereDeleted)
+                                              status = syncStatus
+                                              deleted = filesWereDeleted
                                               done.Set()
                                           End Sub
             SynchronizationContext.SetSynchronizationContext(Nothing)
