@@ -706,7 +706,11 @@ Public Class FTFilesAplying
                                 .Parameters.AddWithValue("@FileName", newFile.Name)
                             End If
 
-420:                        .ExecuteNonQuery()
+                            Try
+420:                            .ExecuteNonQuery()
+                            Finally
+                                .Dispose()
+                            End Try
                         End With
                     Else
                         Throw New Exception("SQLCommand Is Nothing")
