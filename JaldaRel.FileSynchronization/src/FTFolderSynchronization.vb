@@ -187,6 +187,8 @@ Public Class FTFolderSynchronization
             ' Resets the file lists before the run so results from an earlier run are not carried
             ' over.
             CleanCollections()
+            CurrentCount = 0
+            PreviousProgress = 0
 
             If CancellationPending Then Exit Sub
             IgnoredFolders = New Dictionary(Of String, FTIgnoredFolder)
@@ -415,6 +417,15 @@ Public Class FTFolderSynchronization
                     End If
                 Catch ex As Exception
                     FTLog.Error(ex.Message)
+                    Dim cmp As Integer = DirInfo1.Name.ToLower.CompareTo(DirInfo2.Name.ToLower)
+                    If cmp <= 0 Then
+                        DirsEnum1.MoveNext()
+                        DirInfo1 = DirsEnum1.Current.Value
+                    End If
+                    If cmp >= 0 Then
+                        DirsEnum2.MoveNext()
+                        DirInfo2 = DirsEnum2.Current.Value
+                    End If
                 End Try
 
                 If CancellationPending Then Exit Sub
@@ -436,6 +447,8 @@ Public Class FTFolderSynchronization
                         DirInfo1 = DirsEnum1.Current.Value
                     Catch ex As Exception
                         FTLog.Error(ex.Message)
+                        DirsEnum1.MoveNext()
+                        DirInfo1 = DirsEnum1.Current.Value
                     End Try
 
                     If CancellationPending Then Exit Sub
@@ -473,6 +486,8 @@ Public Class FTFolderSynchronization
                         DirInfo2 = DirsEnum2.Current.Value
                     Catch ex As Exception
                         FTLog.Error(ex.Message)
+                        DirsEnum2.MoveNext()
+                        DirInfo2 = DirsEnum2.Current.Value
                     End Try
 
                     If CancellationPending Then Exit Sub
