@@ -33,7 +33,9 @@ Public Module FTSettings
             If Not objGetIgnoredFoldersResult Is Nothing Then
 240:            With objGetIgnoredFoldersResult
                     While .Read()
-                        objIgnoredFoldersCollection.Add(.GetString(0), .GetString(0))
+                        If Not objIgnoredFoldersCollection.Contains(.GetString(0)) Then
+                            objIgnoredFoldersCollection.Add(.GetString(0), .GetString(0))
+                        End If
                     End While
                     .Close()
                 End With
@@ -41,6 +43,7 @@ Public Module FTSettings
             End If
         Catch ex As Exception
             FTLog.Error(ex.Message)
+            Throw
         Finally
             Try
                 If SQLConnection.State = ConnectionState.Open Then
