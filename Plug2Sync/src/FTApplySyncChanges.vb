@@ -1092,6 +1092,8 @@ CancellationPendingPoint:
 
                             If Not SQLreader Is Nothing Then
                                 With SQLreader
+                                    TmpID = -1
+                                    TmpItemID = ""
                                     If .Read Then
                                         TmpID = .GetInt64(0)
                                         TmpItemID = .GetString(1)
@@ -1113,7 +1115,7 @@ CancellationPendingPoint:
                                 If Not ModifiedItemsRightCollection Is Nothing Then
                                     Try
                                         If ModifiedItemsRightCollection.Contains(TmpItemID) Then
-                                            ModifiedItemsRightCollection.Remove(TmpItemID)
+                                            RemoveModifiedItem(ModifiedItemsRightCollection, TmpItemID)
                                         End If
                                     Catch
                                     End Try
@@ -1124,7 +1126,7 @@ CancellationPendingPoint:
                                 If Not ModifiedItemsLeftCollection Is Nothing Then
                                     Try
                                         If ModifiedItemsLeftCollection.Contains(TmpItemID) Then
-                                            ModifiedItemsLeftCollection.Remove(TmpItemID)
+                                            RemoveModifiedItem(ModifiedItemsLeftCollection, TmpItemID)
                                         End If
                                     Catch
                                     End Try
@@ -1392,6 +1394,8 @@ CancellationPendingPoint:
 
                             If Not SQLreader Is Nothing Then
                                 With SQLreader
+                                    tmpID = -1
+                                    strItemID2 = ""
                                     If .Read Then
                                         tmpID = .GetInt64(0)
                                         strItemID2 = .GetString(1)
@@ -1475,6 +1479,8 @@ CancellationPendingPoint:
 
                                 If Not SQLcom Is Nothing Then
                                     With SQLcom
+                                        strCompanyName1 = ""
+                                        strCompanyName2 = ""
                                         If tmpRDOItem1.MessageClass = "IPM.Contact" Then
                                             If tmpRDOItem1.Fields(CType(&H3A16001F, MAPITags)) Is Nothing Then
                                                 strCompanyName1 = ""
@@ -1605,6 +1611,14 @@ CancellationPendingPoint:
             Catch
             End Try
         End Try
+    End Sub
+
+    Private Sub RemoveModifiedItem(ByVal ItemsCollection As Collection, ByVal Key As String)
+        Dim tmpItem As ClassItem = DirectCast(ItemsCollection(Key), ClassItem)
+        ItemsCollection.Remove(Key)
+        If tmpItem.Checked AndAlso Me.FolderPairs.ContainsKey(CInt(tmpItem.FolderID)) Then
+            Me.FolderPairs(CInt(tmpItem.FolderID)).ItemsCount -= 1
+        End If
     End Sub
 
     ''' <summary>

@@ -75,6 +75,7 @@ Public Class OutlookSyncTests
         Add(inbox, "IPM.Note", "Read")
         Add(PCFolder(rdoDefaultFolders.olFolderCalendar), "IPM.Appointment", "Meeting")
         Add(PCFolder(rdoDefaultFolders.olFolderContacts), "IPM.Contact", "Ann Smith")
+        Add(PCFolder(rdoDefaultFolders.olFolderSentMail), "IPM.Note", "Sent")
         RunSync()
         Assert.Equal({"Read", "Unread"}, Subjects(DriveFolder("Inbox")))
         Assert.Equal({"Meeting"}, Subjects(DriveFolder("Calendar")))
@@ -87,7 +88,12 @@ Public Class OutlookSyncTests
         Add(DriveFolder("Inbox").Folders.Add("Projects", "IPF.Note"), "IPM.Note", "Plan")
         Add(inbox, "IPM.Note", "Later")
         Find(PCFolder(rdoDefaultFolders.olFolderCalendar), "Meeting").Delete(0)
+        ' Deleted on the drive: the mail goes to the PC's Deleted Items, and stays there although the meeting,
+        ' deleted on both sides, comes after it and finds its pair already gone.
+        Find(DriveFolder("Sent Items"), "Sent").Delete(0)
+        Find(DriveFolder("Calendar"), "Meeting").Delete(0)
         RunSync()
+        Assert.Equal({"Sent"}, Subjects(PCFolder(rdoDefaultFolders.olFolderDeletedItems)))
         Assert.Equal({"Later", "Read again", "Unread"}, Subjects(inbox))
         Assert.Equal({"Later", "Read again", "Unread"}, Subjects(DriveFolder("Inbox")))
         Assert.Equal({"Plan"}, Subjects(inbox.Folders("Projects")))
