@@ -38,4 +38,12 @@ Friend Class FTBlinkingLabel
         ' Each tick toggles visibility, so 500 ms gives one full hide-and-show cycle per second.
         m_timer.Interval = 500
     End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            m_timer.Stop()
+            m_timer.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
 End Class
