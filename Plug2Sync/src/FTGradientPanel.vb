@@ -24,6 +24,9 @@ Public Class FTGradientPanel
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The brush is built from the current ClientRectangle on every paint, so size and color
         ' changes show on the next repaint.
+        If Not m_gradientBrush Is Nothing Then
+            m_gradientBrush.Dispose()
+        End If
         m_gradientBrush = New Drawing2D.LinearGradientBrush(ClientRectangle, _
             m_ColorA, m_ColorB, m_GradientFillStyle)
 
@@ -43,6 +46,7 @@ Public Class FTGradientPanel
 
     Protected Overrides Sub OnScroll(se As ScrollEventArgs)
         ' Repaints the whole panel after scrolling so the gradient covers the full client area.
+        MyBase.OnScroll(se)
         Invalidate()
     End Sub
 
@@ -63,6 +67,7 @@ Public Class FTGradientPanel
         End Get
         Set(ByVal value As Object)
             m_ColorA = CType(value, Color)
+            GradientChanged(Me, EventArgs.Empty)
         End Set
     End Property
 
@@ -72,6 +77,7 @@ Public Class FTGradientPanel
         End Get
         Set(ByVal value As Object)
             m_ColorB = CType(value, Color)
+            GradientChanged(Me, EventArgs.Empty)
         End Set
     End Property
 End Class
