@@ -82,8 +82,8 @@ Public Class FTListView
     End Sub
 
     ''' <summary>
-    ''' Hides the "What I Sync" link of every row except the given index. The default -1 hides all
-    ''' of them.
+    ''' Hides the "What I Sync" and "Explore" links of every row except the given index. The default
+    ''' -1 hides all of them.
     ''' </summary>
     Private Sub HideAllLinks(Optional ByVal exception As Integer = -1)
         For i As Integer = 0 To Items.Count - 1 Step 1
@@ -91,6 +91,10 @@ Public Class FTListView
             If Me.Controls.Item(lname) IsNot Nothing And i <> exception Then
                 Dim llink1 As LinkLabel = CType(Me.Controls.Item(lname), LinkLabel)
                 llink1.Visible = False
+            End If
+            Dim lname2 As String = "link2_" & i.ToString
+            If Me.Controls.Item(lname2) IsNot Nothing And i <> exception Then
+                Me.Controls.Item(lname2).Visible = False
             End If
         Next
     End Sub
@@ -157,6 +161,7 @@ Public Class FTListView
             Dim cb_name As String = "cb_" & e.ItemIndex
             If Me.Controls.Item(cb_name) IsNot Nothing Then
                 cb = CType(Me.Controls.Item(cb_name), CheckBox)
+                cb.Location = New Point(e.SubItem.Bounds.X + 8, CInt(e.SubItem.Bounds.Y + e.SubItem.Bounds.Height / 2 - cb.Height / 2))
                 If disabled Then
                     If cb.Enabled Then
                         cb.Enabled = False
@@ -347,7 +352,9 @@ Public Class FTListView
             ' plus 16 pixels.
             link2.Location = New Point(link1.Bounds.Right + 16, e.SubItem.Bounds.Y + 20)
 
-            e.Graphics.DrawString(e.SubItem.Text, New Font("Tahoma", 12), TxtBrush, e.SubItem.Bounds.X + 2, e.SubItem.Bounds.Y + 2)
+            Using TitleFont As New Font("Tahoma", 12)
+                e.Graphics.DrawString(e.SubItem.Text, TitleFont, TxtBrush, e.SubItem.Bounds.X + 2, e.SubItem.Bounds.Y + 2)
+            End Using
 
             ' Links appear only on the hovered row, and only if its Tag flag is True.
             If e.ItemIndex = m_last_hover_item And CBool(e.Item.Tag) Then
