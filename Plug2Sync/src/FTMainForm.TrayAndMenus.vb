@@ -315,9 +315,8 @@ Partial Public Class FTMainForm
 
                 NotifyIcon1.Icon = ico
             End If
-            ' This runs even when ico is Nothing. The resulting exception is caught and logged
-            ' below.
-            ico.Dispose()
+            ' The tray keeps the icon it was given, so only the local reference is dropped here.
+            ico = Nothing
         Catch ex As Exception
             FTLog.Error(ex.Message)
         End Try
@@ -463,6 +462,7 @@ Partial Public Class FTMainForm
                 Application.Exit()
             End If
         Catch ex As Exception
+            FTLog.Error(ex.Message)
         End Try
     End Sub
 
@@ -507,6 +507,7 @@ Partial Public Class FTMainForm
             Dim FormResult As DialogResult
             Dim Settings As New FormSettings
             FormResult = Settings.ShowDialog
+            Settings.Dispose()
             ' Icon visibility is reapplied from the saved setting whatever the dialog returned.
             NotifyIcon1.Visible = FTMainSettings.Default.IconVisible
 
