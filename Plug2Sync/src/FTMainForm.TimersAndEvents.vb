@@ -275,7 +275,9 @@ Partial Public Class FTMainForm
             LabelInstantMode.SuspendLayout()
             Dim WH As New SizeF()
             ' Measures against a 1x1 bitmap's Graphics, so no on-screen surface is needed.
-            WH = Graphics.FromImage(New Bitmap(1, 1)).MeasureString(device_status_caption.Text, device_status_caption.Font)
+            Using MeasureBitmap As New Bitmap(1, 1), MeasureGraphics As Graphics = Graphics.FromImage(MeasureBitmap)
+                WH = MeasureGraphics.MeasureString(device_status_caption.Text, device_status_caption.Font)
+            End Using
 
             If WH.Width > 200 Then
                 ' Example: status Top 40 gives last-sync Top 67 when wide, 56 when not. The hint
