@@ -287,7 +287,7 @@ Module FTOutlookFoldersSync
                                   MAPIUtils.HrLocalToGMT(NormalizeDate(tempRowLeft(NormalizedColumnIndexes("FilterDate")))), _
                                   MAPIUtils.HrLocalToGMT(NormalizeDate(tempRowRight(NormalizedColumnIndexes("FilterDate")))), _
                                   CBool(IfConflict), tempRowLeft(NormalizedColumnIndexes("Status")), tmpCompanyNameLeft, tmpCompanyNameRight, _
-                                  NormalizeMessageClass(tempRowLeft(NormalizedColumnIndexes("MessageClass"))), NormalizeMessageClass(tempRowLeft(NormalizedColumnIndexes("MessageClass"))), _
+                                  NormalizeMessageClass(tempRowLeft(NormalizedColumnIndexes("MessageClass"))), NormalizeMessageClass(tempRowRight(NormalizedColumnIndexes("MessageClass"))), _
                                   IIf((tempRowLeft(NormalizedColumnIndexes("UnRead")) And 1) = 1, 0, 1), IIf((tempRowRight(NormalizedColumnIndexes("UnRead")) And 1) = 1, 0, 1))
 
                                 EqualItemsCounter = EqualItemsCounter + (Environment.TickCount - CompareTimeStartCount)
@@ -947,6 +947,12 @@ Module FTOutlookFoldersSync
             selectDeletedItem = Nothing
             tempTable = Nothing
             Columns = Nothing
+            Try
+                If Not SQLReader Is Nothing AndAlso Not SQLReader.IsClosed Then
+                    SQLReader.Close()
+                End If
+            Catch
+            End Try
             SQLReader = Nothing
             SQLCommand = Nothing
             tempRow = Nothing
@@ -1454,7 +1460,7 @@ Module FTOutlookFoldersSync
 185:                            .PairEntryID = LeftEntryID
 190:                            .RightSubject = RightSubject
 192:                            .RightCompanyName = RightCompanyName
-195:                            .LeftSubject = RightSubjectRealValue
+195:                            .LeftSubject = LeftSubjectRealValue
 197:                            .LeftCompanyName = LeftCompanyNameRealValue
 200:                            .LastModified = RightLastModTime
 210:                            .FolderID = FolderID
@@ -1485,7 +1491,7 @@ Module FTOutlookFoldersSync
 305:                            .PairEntryID = RightEntryID
 310:                            .LeftSubject = LeftSubject
 312:                            .LeftCompanyName = LeftCompanyName
-315:                            .RightSubject = LeftSubjectRealValue
+315:                            .RightSubject = RightSubjectRealValue
 317:                            .RightCompanyName = RightCompanyNameRealValue
 320:                            .LastModified = LeftLastModTime
 330:                            .FolderID = FolderID
@@ -1541,7 +1547,7 @@ Module FTOutlookFoldersSync
 590:                        .FolderID = FolderID
 600:                        .FolderLeftEntryID = FolderLeftEntryID
 610:                        .FolderRightEntryID = FolderRightEntryID
-615:                        .MessageClass = MessageClassLeft
+615:                        .MessageClass = MessageClassRight
                             .StoreID = StoreID
                         End With
                     Else
