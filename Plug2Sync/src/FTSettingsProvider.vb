@@ -12,6 +12,7 @@ Public Class FTSettingsProvider
 
     Private Const SETTINGSROOT As String = "Settings"
     Private m_SettingsXML As XmlDocument = Nothing
+    Private m_SettingsFile As String = Nothing
 
     ''' <summary>
     ''' The name argument is ignored, so the provider always registers under ApplicationName.
@@ -89,11 +90,11 @@ Public Class FTSettingsProvider
             For Each SetProp As SettingsPropertyValue In propvals
                 SetValue(SetProp)
             Next
-            ' A failed save is swallowed without logging, and the values stay only in the cached
-            ' document.
+            ' A failed save is logged, and the values stay only in the cached document.
             Try
                 SettingsXML.Save(IO.Path.Combine(GetAppSettingsPath, GetAppSettingsFilename))
             Catch ex As Exception
+                FTLog.Error(ex.Message)
             End Try
         Catch ex As Exception
             FTLog.Error(ex.Message)
@@ -121,17 +122,18 @@ Public Class FTSettingsProvider
     End Function
 
     ''' <summary>
-    ''' Loaded once per provider instance. The save path is worked out again on every save, so after
-    ''' a drive change this content is written into the new drive's folder.
+    ''' Loaded again whenever the settings file path changes, so after a drive change the new
+    ''' drive's own content is used and saved into its folder.
     ''' </summary>
     Private ReadOnly Property SettingsXML() As XmlDocument
         Get
-            If m_SettingsXML Is Nothing Then
+            Dim settingsFile As String = IO.Path.Combine(GetAppSettingsPath, GetAppSettingsFilename)
+            If m_SettingsXML Is Nothing OrElse Not String.Equals(settingsFile, m_SettingsFile, StringComparison.OrdinalIgnoreCase) Then
+                m_SettingsFile = settingsFile
                 m_SettingsXML = New XmlDocument
                 ' No resolver, so loading never fetches external DTDs or entities.
                 m_SettingsXML.XmlResolver = Nothing
                 Try
-                    Dim settingsFile As String = IO.Path.Combine(GetAppSettingsPath, GetAppSettingsFilename)
                     If IO.File.Exists(settingsFile) Then
                         m_SettingsXML.Load(settingsFile)
                     Else
