@@ -46,7 +46,7 @@ Public Class FormCustomFoldersSettings
             ' The first name in array order that starts the text wins. A shorter name listed
             ' earlier therefore takes precedence over a longer one that begins the same way.
             If NewFolder.StartsWith(FTFileSyncFolders.FTSpecialFoldersNames(SpecFolder)) Then
-                FolderPath.Path = NewFolder.Replace(FTFileSyncFolders.FTSpecialFoldersNames(SpecFolder), FTFileSyncFolders.GetFolderPath(SpecFolder))
+                FolderPath.Path = FTFileSyncFolders.GetFolderPath(SpecFolder) & NewFolder.Substring(FTFileSyncFolders.FTSpecialFoldersNames(SpecFolder).Length)
                 IsSpecial = True
                 Exit For
             End If
@@ -270,7 +270,7 @@ Public Class FormCustomFoldersSettings
     End Sub
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim FolderDialog As New FolderBrowserDialog()
+        Using FolderDialog As New FolderBrowserDialog()
         Dim dlgResult As DialogResult
         With FolderDialog
             ' The late-bound Name is compared with the designer names, so renaming a button breaks
@@ -305,6 +305,7 @@ Public Class FormCustomFoldersSettings
                 End Select
             End If
         End With
+        End Using
     End Sub
 
     Private Sub Text_Changed(ByVal sender As Object, ByVal e As EventArgs)
