@@ -66,8 +66,8 @@ Public Class FormDeletionOptions
 
 
     ''' <summary>
-    ''' Every exception here is swallowed, so ButtonOK_Click closes the dialog even when saving
-    ''' fails.
+    ''' Every exception here is logged and rethrown, so ButtonOK_Click keeps the dialog open when
+    ''' saving fails.
     ''' </summary>
     Private Sub SaveSettings()
         Try
@@ -91,6 +91,8 @@ Public Class FormDeletionOptions
 
             End With
         Catch ex As Exception
+            Call JaldaRel.Log.FTLog.Error(ex.Message)
+            Throw New Exception("Error have been already logged in FormDeletionOptions_SaveSettings()")
         End Try
     End Sub
 
