@@ -237,13 +237,14 @@ Public Class FormMyDocumentsFilters
             sf = Nothing
         Catch ex As Exception
             FTLog.Error(ex.Message)
+            Throw New Exception("Error have been already logged in SaveSettings()")
         End Try
     End Sub
 
 #Region " B U T T O N S "
     Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
         Try
-            ' SaveSettings logs and swallows its own errors, so the form closes even when saving
+            ' SaveSettings logs and rethrows its own errors, so the form stays open when saving
             ' failed.
             SaveSettings()
             Me.Close()
