@@ -921,9 +921,9 @@ Public Class FormSettings
     End Sub
     Private Sub SetAutoRun()
 
+        Dim regApp As Microsoft.Win32.RegistryKey = Nothing
         Try
 
-            Dim regApp As Microsoft.Win32.RegistryKey
             Dim stAppName As String
             Dim stSysStartKey As String
             Dim stAppPathWithParams As String
@@ -950,17 +950,21 @@ Public Class FormSettings
             End If
         Catch ex As Exception
             FTLog.Error(ex.Message)
+        Finally
+            If Not (regApp Is Nothing) Then
+                regApp.Close()
+            End If
         End Try
 
     End Sub
 
     Private Function IsAutoRun() As Boolean
 
+        Dim regApp As Microsoft.Win32.RegistryKey = Nothing
         Try
 
             Dim stAppName As String
             Dim stSysStartKey As String
-            Dim regApp As Microsoft.Win32.RegistryKey
             Dim stAppPathWithParams As String
 
             stAppName = Application.ProductName
@@ -984,6 +988,10 @@ Public Class FormSettings
             End If
         Catch ex As Exception
             FTLog.Error(ex.Message)
+        Finally
+            If Not (regApp Is Nothing) Then
+                regApp.Close()
+            End If
         End Try
 
         Return False
