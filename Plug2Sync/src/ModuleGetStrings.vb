@@ -50,7 +50,7 @@ Module ModuleGetStrings
             End If
 
             lCase = 100
-            If File = "English.ini" Then
+            If Not IO.File.Exists(File) Then
                 Throw New Exception("No language file found!")
             End If
 
