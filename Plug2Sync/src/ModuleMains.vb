@@ -479,7 +479,7 @@ Module ModuleMains
                     .CommandText = "CREATE TABLE IF NOT EXISTS ""tblFiles"" (""ID"" INTEGER PRIMARY KEY AUTOINCREMENT, ""FileName"" TEXT DEFAULT """", ""LastModificationTime1"" INTEGER, ""LastModificationTime2"" INTEGER, ""FolderID"" INTEGER);"
                     .ExecuteNonQuery()
 
-                    .CommandText = "CREATE UNIQUE INDEX IF NOT EXISTS ""tblFiles_index"" on tblItems (ID);"
+                    .CommandText = "CREATE UNIQUE INDEX IF NOT EXISTS ""tblFiles_index"" on tblFiles (ID);"
                     .ExecuteNonQuery()
 
                     .CommandText = "CREATE TABLE IF NOT EXISTS ""tblFileFolders"" (""ID"" INTEGER PRIMARY KEY AUTOINCREMENT, ""VirtualFolderName"" TEXT DEFAULT """", ""RealFolderName"" TEXT DEFAULT """", ""SyncID"" INTEGER, ""Active"" INTEGER);"
