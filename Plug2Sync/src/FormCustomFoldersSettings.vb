@@ -270,7 +270,7 @@ Public Class FormCustomFoldersSettings
     End Sub
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Using FolderDialog As New FolderBrowserDialog()
+        Dim FolderDialog As New FolderBrowserDialog()
         Dim dlgResult As DialogResult
         With FolderDialog
             ' The late-bound Name is compared with the designer names, so renaming a button breaks
@@ -305,7 +305,7 @@ Public Class FormCustomFoldersSettings
                 End Select
             End If
         End With
-        End Using
+        FolderDialog.Dispose()
     End Sub
 
     Private Sub Text_Changed(ByVal sender As Object, ByVal e As EventArgs)
