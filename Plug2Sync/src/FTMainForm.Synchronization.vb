@@ -243,8 +243,8 @@ Partial Public Class FTMainForm
 
         End Try
 
-        ' A failure in this second block is logged, and the sync flags, device mode and watchers
-        ' are restored.
+        ' A failure in this second block is logged, and SyncComplete restores the sync flags,
+        ' device mode and watchers.
         Try
 
             Dim CustomFoldersWithoutSpecial As FTCustomFolders
@@ -288,21 +288,8 @@ Partial Public Class FTMainForm
 
         Catch ex As Exception
             FTLog.Error(ex.Message)
-
-            Try
-                FTOutlookProviderHelper.SyncInProgres = False
-                SyncStarted = False
-                If (Not ActiveDrive Is Nothing) AndAlso IsDriveExists() Then
-                    Me.SetDeviceMode(FTDeviceMode.device_connected)
-                Else
-                    Me.SetDeviceMode(FTDeviceMode.device_disconnected)
-                End If
-                If Not FTOutlookProviderHelper.IsAdvancedPushEnabled() Then
-                    EnableImmediateMode()
-                End If
-            Catch ex2 As Exception
-                FTLog.Error(ex2.Message)
-            End Try
+            ' Ends the run as a failed worker run ends it.
+            m_synchronizer_SyncComplete(FTMainSync.FTSyncStatus.SyncFailed, True, False)
 
             Exit Sub
         Finally
