@@ -288,7 +288,7 @@ Imports JaldaRel.FileSyncCommon
         Dim HasPair As Boolean = False
         Dim FilePath1 As String = ""
         Dim LastModificationTime1 As DateTime
-        GetRightFileDBInfo(FileInformation.Name, FilePath1, LastModificationTime1, HasPair)
+        GetLeftFileDBInfo(FileInformation.Name, LastModificationTime1, HasPair)
         If HasPair Then
             'pair was found, it means that some file was modified and it needs to be updated
             If FileInformation.LastWriteTime.ToUniversalTime > LastModificationTime1 Then
@@ -310,7 +310,7 @@ Imports JaldaRel.FileSyncCommon
         Dim HasPair1 As Boolean = False
         Dim LastModificationTime1, LastModificationTime2 As DateTime
 
-        GetRightFileDBInfo(FileInformation1.Name, FilePath1, LastModificationTime1, HasPair1)
+        GetLeftFileDBInfo(FileInformation1.Name, LastModificationTime1, HasPair1)
         GetRightFileDBInfo(FileInformation2.Name, FilePath2, LastModificationTime2, HasPair2)
 
         ' SyncDirection 1 skips the folder-2 check and 2 skips the folder-1 check. Any other value
@@ -767,6 +767,8 @@ Imports JaldaRel.FileSyncCommon
 
         Catch ex As Exception
             FTLog.Error(ex.Message)
+        Finally
+            If SQLDataReader IsNot Nothing Then SQLDataReader.Close()
         End Try
     End Sub
 
@@ -784,13 +786,14 @@ Imports JaldaRel.FileSyncCommon
             Try
                 FileSystemInformations = DirectoryInformation.GetFileSystemInfos
             Catch ex As Exception
+                Throw
             End Try
         Else
             Throw New Exception("Directory is null")
         End If
 
-        ' If the folder cannot be read, the error is swallowed and an empty list is returned, so
-        ' the folder looks empty to the caller.
+        ' If the folder cannot be read, the error goes to the caller, which logs it and leaves the
+        ' folder out of this run rather than take it for empty.
         If FileSystemInformations Is Nothing Then Return fileList
 
         FileSyncFilter = FileFilter
