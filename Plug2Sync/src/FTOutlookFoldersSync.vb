@@ -410,15 +410,13 @@ Module FTOutlookFoldersSync
                             End If 'End if for string and integers
 
                         Else 'recordsets are different types
-                            Dim GetRowLeftCounter As Integer
-                            GetRowLeftCounter = Environment.TickCount
-920:                        Call GetRowLeft(tempTableLeft, tempRowLeft)
-                            GetRowCounterLeft = GetRowCounterLeft + (Environment.TickCount - GetRowLeftCounter)
-
-                            Dim GetRowRightCounter3 As Integer
-                            GetRowRightCounter3 = Environment.TickCount
-930:                        Call GetRowRight(tempTableRight, tempRowRight)
-                            GetRowCounterRight = GetRowCounterRight + (Environment.TickCount - GetRowRightCounter3)
+                            ' An error value (Integer) sorts first: it becomes the least value of the
+                            ' other side's type, and the same rows are compared again.
+920:                        If TypeName(tempRowLeft(J)) = "Integer" Then
+                                tempRowLeft(J) = IIf(TypeName(tempRowRight(J)) = "String", String.Empty, Date.MinValue)
+930:                        Else
+                                tempRowRight(J) = IIf(TypeName(tempRowLeft(J)) = "String", String.Empty, Date.MinValue)
+                            End If
                         End If 'are of the same type
                         Exit For
                     End If

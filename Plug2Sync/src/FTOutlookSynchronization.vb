@@ -589,7 +589,7 @@ Imports JaldaRel.OutlookFilters
                             ElseIf (ifld.IsSynchronized) Then
                                 Return True
                             End If
-                        ElseIf ((IgnoredFolders.ContainsKey(DestinationFolder.Parent.EntryID)) AndAlso IgnoredFolders(DestinationFolder.Parent.EntryID).IsSynchronized) Then
+                        ElseIf ((IgnoredFolders.ContainsKey(DestinationFolder.Parent.EntryID)) AndAlso IgnoredFolders(DestinationFolder.Parent.EntryID).IsIgnored) Then
                             Exit Function
                         End If
 
@@ -799,7 +799,7 @@ Imports JaldaRel.OutlookFilters
                                 Result = True
                             End If
 
-                            If CancellationPending Then Exit Function
+                            If CancellationPending Then Return Result
 
                             ifld.IsSynchronized = True
 

@@ -122,6 +122,30 @@ Public Class OutlookSyncTests
     End Sub
 
     <Fact>
+    Public Sub ASubfolderStillSyncsAfterAStoppedFirstSync()
+        Dim inbox As RDOFolder = PCFolder(rdoDefaultFolders.olFolderInbox)
+        Add(inbox.Folders.Add("Projects", "IPF.Note"), "IPM.Note", "Plan")
+        RunSync()
+        ' What a Stop during a first sync leaves: the drive's folder records go, the folder pairs stay.
+        Using driveDb As New JaldaRel.DriveDatabase.FTDriveDbProvider(Drive.Root)
+            driveDb.RemoveIgnoredFolders(Session.Stores.DefaultStore.EntryID, DriveStore().EntryID)
+        End Using
+        Add(inbox.Folders("Projects"), "IPM.Note", "Budget")
+        RunSync()
+        Assert.Equal({"Budget", "Plan"}, Subjects(DriveFolder("Inbox\Projects")))
+    End Sub
+
+    <Fact>
+    Public Sub AnAppointmentWithoutASubjectGoesToTheDriveBesideOneWithASubject()
+        Dim calendar As RDOFolder = PCFolder(rdoDefaultFolders.olFolderCalendar)
+        Add(calendar, "IPM.Appointment", "Meeting")
+        RunSync()
+        calendar.Items.Add("IPM.Appointment").Save()
+        RunSync()
+        Assert.Equal({Nothing, "Meeting"}, Subjects(DriveFolder("Calendar")))
+    End Sub
+
+    <Fact>
     Public Sub TheTrialSyncsOnlyTheDefaultFoldersOfTheDefaultStore()
         Add(PCFolder(rdoDefaultFolders.olFolderInbox), "IPM.Note", "Mine")
         Add(Session.Stores.DefaultStore.IPMRootFolder.Folders.Add("Custom", "IPF.Note"), "IPM.Note", "Extra")
