@@ -97,7 +97,7 @@ namespace JaldaRel.Helpers
                 object messageClass = null;
                 for (int i = 0; i < foldersList.Count; i++)
                 {
-                    String subFolderName = foldersList[i].Replace("%2F", "/");
+                    String subFolderName = foldersList[i].Replace("%25", "%").Replace("%2F", "/").Replace("%5C", "\\");
                     subFolder = folder.Folders[subFolderName];
                     sourceSubFolder = sourceFolder != null ? sourceFolder.Folders[subFolderName] : null;
                     if (i == foldersList.Count - 1)

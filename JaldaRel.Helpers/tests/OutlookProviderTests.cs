@@ -97,12 +97,14 @@ namespace JaldaRel.Helpers.Tests
             Assert.Equal(new[] { "in progress" }, FilteredSubjects(tasks, new FTTasksFilter(false, true, false, null)));
         }
 
-        [Fact]
-        public void CreateFolder_MakesNestedFoldersThatGetFolderFromPathFinds_NameWithSlash()
+        [Theory]
+        [InlineData("A/B")]
+        [InlineData("Sale 50%")]
+        public void CreateFolder_MakesNestedFoldersThatGetFolderFromPathFinds_NameWithAnEscapedCharacter(string name)
         {
             RDOStore source = NewStore();
             RDOFolder sourceFolder = source.IPMRootFolder.Folders.Add("Inbox", "IPF.Note")
-                .Folders.Add("A/B", "IPF.Note").Folders.Add("C", "IPF.Contact");
+                .Folders.Add(name, "IPF.Note").Folders.Add("C", "IPF.Contact");
             RDOStore target = NewStore();
             object type = FTOutlookProviderHelper.GetRdoFolderTypeFromItemType(sourceFolder.DefaultMessageClass);
 
