@@ -104,13 +104,13 @@ Module ModuleCategories
                     FieldValue = HiddenItems.Fields(&H7C080102)
 
                     If FieldValue.Length > 0 Then
-                        ' ASCII decoding turns any byte above 127 into "?".
-                        Dim AsciiDecoder As New System.Text.ASCIIEncoding
+                        ' The category list is XML in UTF-8.
+                        Dim Utf8Decoder As New System.Text.UTF8Encoding
                         Dim valueArray As Array = FieldValue
                         ' CByte throws for elements outside 0 to 255. That aborts the whole fill
                         ' and is logged.
                         Dim byteArray() As Byte = Array.ConvertAll(Of Object, Byte)(valueArray, New Converter(Of Object, Byte)(AddressOf ModuleCategories.ObjectToByte))
-                        UnicodeItem = AsciiDecoder.GetString(byteArray)
+                        UnicodeItem = Utf8Decoder.GetString(byteArray)
                     Else
                         UnicodeItem = ""
                     End If

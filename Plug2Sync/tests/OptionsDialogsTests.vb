@@ -160,16 +160,16 @@ Public Class OptionsDialogsTests
                 session.Logon()
                 Dim calendar As RDOFolder = session.GetDefaultFolder(rdoDefaultFolders.olFolderCalendar)
                 Dim list As RDOMail = calendar.HiddenItems.Add("IPM.Configuration.CategoryList")
-                list.Fields(&H7C080102) = Text.Encoding.ASCII.GetBytes("<categories><category name=""Holiday""/><category name=""Travel""/></categories>")
+                list.Fields(&H7C080102) = Text.Encoding.UTF8.GetBytes("<categories><category name=""Geschäft""/><category name=""Travel""/></categories>")
                 list.Save()
                 AddAppointment(calendar, "plain", 0, "Travel")
                 AddAppointment(calendar, "private", 2, Nothing)
-                AddAppointment(calendar, "holiday", 0, "Holiday")
+                AddAppointment(calendar, "holiday", 0, "Geschäft")
                 session.Logoff()
 
                 Dim f As New FormCalendarFilters
                 PressOK(f, Sub()
-                               Assert.Equal({"Holiday", "Travel"}, f.ListBoxCategories.Items.Cast(Of String)())
+                               Assert.Equal({"Geschäft", "Travel"}, f.ListBoxCategories.Items.Cast(Of String)())
                                f.CheckBoxSyncPrivate.Checked = True
                                f.CheckBoxWithCategories.Checked = True
                                f.ListBoxCategories.SetItemChecked(0, True)
