@@ -254,6 +254,7 @@ Public Class FormSyncFolderList
                 ' early exit in Initialize.
                 If Me.TreeViewFolders.Nodes(0).Name = "___empty_node___" Then
                     Me.TreeViewFolders.Nodes(0).Remove()
+                    Me.FullTree.Nodes.RemoveByKey("___empty_node___")
                 End If
 
                 Dim virtualPath As String = JaldaRel.FileSyncCommon.FTFileSyncFolders.GetVirtualEntryPath(tmpDirInfo.FullName)
@@ -290,6 +291,9 @@ Public Class FormSyncFolderList
                 If Not newNode.Checked Then
                     newNode.Checked = True
                 End If
+                ' While "show only marked" is on, OK and the filter's end copy the full tree back,
+                ' so it gets the new folder too.
+                If Me.CheckBoxShowMarked.Checked Then Me.FullTree.Nodes.Add(newNode.Clone())
             End If
 
             WaitScreen.ForceClose = True
@@ -1064,15 +1068,18 @@ Public Class FormSyncFolderList
 
                         DeviceDbProvider.CommitTransaction()
                     Catch ex As Exception
+                        Throw
                     Finally
                     End Try
                 Catch
                     DeviceDbProvider.RollbackTransaction()
+                    Throw
                 End Try
             End Using
 
         Catch ex As Exception
             JaldaRel.Log.FTLog.Error(ex.Message)
+            Throw New Exception("Error have been already logged in FormSyncFolderList_SaveIngoredFolders()")
         End Try
     End Sub
 
@@ -1292,6 +1299,7 @@ Public Class FormSyncFolderList
             Dim NewSyncID As Integer = DriveDbProvider.AddSyncID(JaldaRel.Log.FTLog.ComputerID, ModuleMains.ActiveDrive.DrivePlug2SyncID)
             'check first level
             For Each folder As TreeNode In Me.TreeViewFolders.Nodes
+                If folder.ForeColor = Color.Gray Then Continue For
                 ' For OtherFolders every top-level node is custom. For the other categories index
                 ' 0 is the category root, which SaveIngoredFolders has already written.
                 If Me.DataType = JaldaRel.FileSyncCommon.FTFileSyncFolders.FTSpecialFolders.Other OrElse folder.Index <> 0 Then

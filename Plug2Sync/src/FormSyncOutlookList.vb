@@ -1517,7 +1517,7 @@ Public Class FormSyncOutlookList
 
     ''' <summary>
     ''' Saves all choices in one drive-database transaction. If anything in the loop throws,
-    ''' CommitTransaction is skipped.
+    ''' CommitTransaction is skipped, the transaction is rolled back and the error goes to the caller.
     ''' </summary>
     Private Sub FillIngoredFolders()
         If Me.TreeViewOutlookFolders.Nodes.Count <= 0 Then Exit Sub
@@ -1567,6 +1567,7 @@ Public Class FormSyncOutlookList
                     Next
                     FTD.CommitTransaction()
                 Catch ex As Exception
+                    Throw
                 Finally
                     Me.TreeViewOutlookFolders.Enabled = True
                     Me.ResumeLayout()
@@ -1574,6 +1575,7 @@ Public Class FormSyncOutlookList
                 End Try
             Catch ex As Exception
                 FTD.RollbackTransaction()
+                Throw
             Finally
             End Try
         End Using

@@ -151,6 +151,12 @@ Public Class WhatISyncTests
     End Sub
 
     <Fact>
+    Public Sub OKOnOtherFoldersWithNoFolderAddedRegistersNoCustomFolder()
+        ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_other, AddressOf PressOK)
+        Assert.Empty(DriveRows("SELECT FolderPath FROM tblCustomFolders"))
+    End Sub
+
+    <Fact>
     Public Sub TheFolderDialogDoesNotAnswerOKWhenThePCDatabaseCannotTakeTheDrive()
         Dim pictures As String = FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures)
         Directory.CreateDirectory(pictures)
@@ -166,6 +172,21 @@ Public Class WhatISyncTests
             JaldaRel.Helpers.FTDbHelper.SQLConnection.Dispose()
             JaldaRel.Helpers.FTDbHelper.SQLConnection = pcDatabase
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheWhatISyncDialogsDoNotAnswerOKWhileTheDriveDatabaseIsBusy()
+        Directory.CreateDirectory(FTFileSyncFolders.GetFolderPath(FTFileSyncFolders.FTSpecialFolders.MyPictures))
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked = True
+        Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked = True
+        ' Another program writing to the drive's database: the dialogs' saves wait for it and give up
+        Using holder As New JaldaRel.DriveDatabase.FTDriveDbProvider(Drive.Root)
+            holder.Transaction = holder.BeginTransaction()
+            ClickWhatISync(Of FormSyncFolderList)(FTSyncDataType.sync_data_pics, AddressOf PressOK)
+            ClickWhatISync(Of FormSyncOutlookList)(FTSyncDataType.sync_data_outlook, AddressOf PressOK)
+        End Using
+        Assert.True(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_pics)).Checked)
+        Assert.True(Main.AllFolders.Items(CInt(FTSyncDataType.sync_data_outlook)).Checked)
     End Sub
 
     Private Function DriveStore() As RDOStore
