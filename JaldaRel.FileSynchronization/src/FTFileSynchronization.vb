@@ -306,7 +306,6 @@ Imports JaldaRel.FileSyncCommon
         'gets information from database's table tblFiles about files and compares file modify time with information from table
         Dim FilePath2 As String = ""
         Dim HasPair2 As Boolean = False
-        Dim FilePath1 As String = ""
         Dim HasPair1 As Boolean = False
         Dim LastModificationTime1, LastModificationTime2 As DateTime
 
